@@ -1,0 +1,339 @@
+Imports System
+Imports System.Collections.Generic
+Imports System.Text
+Imports System.Globalization
+
+Module Program
+    Public Sub Main(ByVal args() As String)
+        Dim mathExpresion As MathExpression = MathExpression.parseMathExpression("4ab(-ab+9xy)")
+        Dim strMathExpression As String = mathExpresion.ToString()
+        Console.WriteLine(strMathExpression)
+        Console.WriteLine(mathExpresion.Eval())
+    End Sub
+
+End Module
+''' <summary>
+''' Says which of Term's fields holds the value.
+''' </summary>
+Public Enum Tipo
+    coefficient
+    variable
+    MathExpression
+End Enum
+
+Public Class Global11
+    ''' <summary>
+    ''' Parsing and printing use en-US number conventions, so "2.5" is read with a dot as the
+    ''' decimal separator.
+    ''' </summary>
+    Public Shared us As CultureInfo = New CultureInfo("en-US", True)
+End Class
+
+Class AtomicExpression
+    Public terms As List(Of Factors)
+    Public Shared Function parseExpression(ByVal s As String) As AtomicExpression
+        Dim ret As AtomicExpression
+        Dim a() As String = s.Split("+")
+        Dim len1 As Int32 = a.Length()
+        Dim i As Int32
+        ' Splits on "-" only when the text has no "+".
+        If len1 = 1 Then
+            a = a(0).Split("-")
+            len1 = a.Length()
+        End If
+        For i = 0 To len1 - 1
+            If i = 0 Then
+                ret = New AtomicExpression With {
+                    .terms = New List(Of Factors) From {
+                        Factors.parseFactors(a(i))
+                    }
+                }
+            Else
+                ret.terms.Add(Factors.parseFactors(a(i)))
+            End If
+        Next
+        If len1 = 0 Then
+            Return Nothing
+        End If
+        Return ret
+    End Function
+
+    Public Function Eval() As Double
+        Dim sum As Double = 0
+        For Each o As Factors In terms
+            sum += o.Eval()
+        Next
+        Return sum
+    End Function
+
+    Public Overrides Function ToString() As String
+        Dim ret As StringBuilder = New StringBuilder()
+        If terms.Count = 0 Then
+            Return ""
+        Else
+            If terms.Count() > 0 Then
+                ret.Append(terms.Item(0).ToString())
+                Dim i As Int32
+                For i = 1 To Me.terms.Count() - 1
+                    ' A "+" is inserted only when the term does not already print with a leading
+                    ' minus. So terms 3 and -2 print as "3-2", and terms 3 and 2 print as "3+2".
+                    If terms.Item(i).ToString()(0) <> "-" Then
+                        ret.Append("+")
+                    End If
+
+                    ret.Append(terms.Item(i).ToString())
+                Next i
+            End If
+
+            Return ret.ToString()
+        End If
+    End Function
+End Class
+
+Partial Class Factors
+    Public Shared Function parseFactors(ByVal s As String) As Factors
+        Dim ret As Factors
+        Dim a() As String = s.Split("*")
+        Dim len1 As Int32 = a.Length()
+        Dim i As Int32
+        ' Falls back to splitting on "(" and then on ")" only when no "*" is present.
+        If len1 = 1 Then
+            a = a(0).Split("(")
+            len1 = a.Length()
+
+            If len1 = 1 Then
+                a = a(0).Split(")")
+                len1 = a.Length()
+            End If
+        End If
+
+        For i = 0 To len1 - 1
+            If i = 0 Then
+                ret = New Factors With {
+                    .terms = New List(Of Factor) From {
+                        Factor.parseFactor(a(i))
+                    }
+                }
+            Else
+                ret.terms.Add(Factor.parseFactor(a(i)))
+            End If
+        Next
+
+        If len1 = 0 Then
+            Return Nothing
+        Else
+            Return ret
+        End If
+    End Function
+
+    Public Function Eval() As Double
+        ' Needs at least one factor.
+        Dim val As Double = terms.Item(0).Eval()
+
+        If terms.Count > 1 Then
+
+            Dim i As Integer = 1
+
+            Do While i < terms.Count
+
+                val *= terms.Item(i).Eval()
+                i = i + 1
+            Loop
+        End If
+
+        Return val
+    End Function
+
+    Public Overrides Function ToString() As String
+        Dim ret As StringBuilder = New StringBuilder()
+        If terms.Count = 0 Then
+            Return ""
+        Else
+            If terms.Count() > 0 Then
+                ret.Append(terms.Item(0).ToString())
+                Dim i As Int32
+                For i = 1 To Me.terms.Count() - 1
+                    ret.Append("*")
+                    ret.Append(terms.Item(i).ToString())
+                Next i
+            End If
+
+            Return ret.ToString()
+        End If
+    End Function
+End Class
+
+Class Term
+    Public Shared Function parseTerm(ByVal s As String) As Term
+        Dim trimmedString As String = ""
+        ' A bare minus sign becomes the coefficient -1.
+        If s = "-" Then
+            trimmedString = "-1"
+        Else
+            trimmedString = s
+        End If
+        Dim ret As Term = New Term()
+
+        ' The first character picks the kind. Anything other than a digit, a minus sign or a
+        ' letter is taken as bracketed, and its first and last characters are stripped. An empty
+        ' string throws IndexOutOfRangeException.
+        If Char.IsNumber(trimmedString(0)) = True OrElse trimmedString(0) = "-" Then
+            ret.coefficient = Convert.ToDouble(trimmedString, Global11.us)
+            ret.tipo = Tipo.coefficient
+        ElseIf Char.IsLetter(trimmedString(0)) = True Then
+            ret.variable = trimmedString
+            ret.tipo = Tipo.variable
+        Else
+            Dim len As Int32 = trimmedString.Length()
+            ret.expression = MathExpression.parseMathExpression(trimmedString.Substring(1, len - 2))
+            ret.tipo = Tipo.MathExpression
+        End If
+
+        Return ret
+    End Function
+
+    Public Function Eval() As Double
+        If Me.tipo = Tipo.MathExpression Then
+            Return expression.Eval()
+        ElseIf Me.tipo = Tipo.variable Then
+            Console.Write("Unknow Variable {0}: ", Me.variable)
+            Return Convert.ToDouble(Console.ReadLine(), Global11.us)
+        Else
+            Return coefficient
+        End If
+        Return coefficient
+    End Function
+
+    Public Overrides Function ToString() As String
+        If Me.tipo = Tipo.MathExpression Then
+            Return "(" + expression.ToString() + ")"
+        ElseIf Me.tipo = Tipo.variable Then
+            Return variable
+        Else
+            Return coefficient.ToString(Global11.us)
+        End If
+    End Function
+    Public coefficient As Double
+    Public variable As String
+    Public expression As MathExpression
+    Public tipo As Tipo
+End Class
+
+Class Factor
+    Public Shared Function parseFactor(ByVal s As String) As Factor
+        Dim trimmedString As String = s.Trim()
+
+        Dim ret As Factor = New Factor()
+        Dim a() As String = trimmedString.Split("^")
+        Dim len1 As Int32 = a.Length()
+        Dim i As Int32
+        For i = 0 To len1 - 1
+            If i = 0 Then
+                ret.term = Term.parseTerm(a(i))
+            Else
+                ' Each later part overwrites the exponent, so "2^3^4" keeps base 2 and exponent 4.
+                ret.exponent = Term.parseTerm(a(i))
+            End If
+        Next i
+
+        Return ret
+    End Function
+
+    Public Function Eval() As Double
+        ' A missing exponent means power 1. A negative base with a fractional exponent yields NaN,
+        ' e.g. (-8)^(1/3).
+        Return term.Eval() ^ (If(exponent Is Nothing, 1, exponent.Eval()))
+    End Function
+    Public Overrides Function ToString() As String
+        If exponent Is Nothing Then
+            Return term.ToString()
+        End If
+        Return term.ToString() + "^" + exponent.ToString()
+    End Function
+
+    Public term As Term
+    Public exponent As Term
+End Class
+
+Partial Public Class MathExpression
+    Public Shared Function parseMathExpression(ByVal s As String) As MathExpression
+        Dim ret As MathExpression = New MathExpression()
+        ' Keeps the untrimmed input.
+        ret._sMathExpression = s
+        Dim trimmedString As String = s.Trim()
+        Dim len As Integer = trimmedString.Length()
+        Dim bracket As Integer = 0
+        Dim beginTerm As Integer = 0
+        Dim i As Integer = 0
+
+        ' Runs one pass past the last character so that i = len can flush the final segment.
+        Do While i <= len
+            ' All three bracket kinds share one depth counter, so operators at any nesting depth
+            ' are skipped. The kind of bracket is not matched.
+            If i < len AndAlso (trimmedString(i) = "("c OrElse trimmedString(i) = "["c OrElse trimmedString(i) = "{"c) Then
+
+                bracket += 1
+                i += 1
+            ElseIf i < len AndAlso (trimmedString(i) = ")"c OrElse trimmedString(i) = "]"c OrElse trimmedString(i) = "}"c) Then
+
+                bracket -= 1
+                i += 1
+            ElseIf i = len OrElse (bracket = 0 AndAlso i <> beginTerm) AndAlso (trimmedString(i) = "+"c OrElse trimmedString(i) = "-"c OrElse trimmedString(i) = "*"c OrElse trimmedString(i) = "^"c) Then
+
+                Dim lastChar As Char = Nothing
+
+                If i <> beginTerm Then
+                    lastChar = trimmedString(i - 1)
+                End If
+
+                If trimmedString.Substring(beginTerm, i - beginTerm) <> "" Then
+                    ' A segment ending in "*" or "^" does not start a new summand. Its factors
+                    ' join the last summand instead.
+                    If lastChar <> "*"c AndAlso lastChar <> "^"c Then
+                        If ret.expression Is Nothing Then
+                            ret.expression = AtomicExpression.parseExpression(trimmedString.Substring(beginTerm, i - beginTerm))
+                        Else
+                            Dim sumExpr As AtomicExpression = AtomicExpression.parseExpression(trimmedString.Substring(beginTerm, i - beginTerm))
+
+                            For Each o As Factors In sumExpr.terms
+                                ret.expression.terms.Add(o)
+                            Next
+                        End If
+                    Else
+                        Dim newFactors As Factors = Factors.parseFactors(trimmedString.Substring(beginTerm, i - beginTerm))
+
+                        If ret.expression Is Nothing Then
+                            ret.expression = New AtomicExpression With {
+                                .terms = New List(Of Factors)()
+                            }
+                            ret.expression.terms.Add(newFactors)
+                        Else
+                            ' Only the first factor of the new group is appended.
+                            ret.expression.terms(ret.expression.terms.Count() - 1).terms.Add(newFactors.terms.Item(0))
+                        End If
+                    End If
+
+                    ' The next segment starts at the operator, not after it, so its sign stays
+                    ' with it.
+                    beginTerm = i
+                End If
+
+                i += 1
+            Else
+                i += 1
+            End If
+        Loop
+
+        ' Empty or blank input leaves expression as Nothing, so Eval and ToString then throw.
+        Return ret
+    End Function
+
+    Public Function Eval() As Double
+        Return expression.Eval()
+    End Function
+
+    Public Overrides Function ToString() As String
+        Return expression.ToString()
+    End Function
+    Public ReadOnly Property sMathExpression As String
+End Class

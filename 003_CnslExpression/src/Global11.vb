@@ -1,0 +1,7 @@
+Imports System.Globalization
+Public Class Global11
+    ''' <summary>
+    ''' Shared invariant culture, so numbers use '.' on every machine locale.
+    ''' </summary>
+    Public Shared us As CultureInfo = CultureInfo.InvariantCulture
+End Class

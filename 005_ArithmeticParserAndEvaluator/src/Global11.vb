@@ -1,0 +1,8 @@
+Imports System.Globalization
+
+Public Module Global11
+	''' <summary>
+	''' Invariant culture makes "." the decimal separator on any machine, so "1.5" reads as 1.5.
+	''' </summary>
+	Friend us As CultureInfo = CultureInfo.InvariantCulture
+End Module

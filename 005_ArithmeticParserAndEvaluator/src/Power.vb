@@ -1,0 +1,51 @@
+Imports System.Text.RegularExpressions
+
+Friend Module Power
+
+	''' <summary>
+	''' Bases are stacked left to right and popped, making "^" right-associative: "2^3^2" is 2^9 =
+	''' 512.
+	''' </summary>
+	Public Function ParsePower(s As String) As Double
+		Dim result As Double
+		Try
+			Dim stack As New Stack(Of String)()
+			Dim iLeft As Integer = 0
+			Dim iPosSon As Integer = s.IndexOf("^")
+			Dim negate As Boolean = Regex.IsMatch(s, "^-", RegexOptions.IgnorePatternWhitespace)
+			Dim sTerm As String
+
+			While iPosSon > -1
+				sTerm = s.Substring(iLeft, iPosSon - iLeft)
+				While Regex.Matches(sTerm, "\(").Count <> Regex.Matches(sTerm, "\)").Count
+					iPosSon = s.IndexOf(")", iPosSon + 1)
+					If iPosSon = -1 Then
+						Exit While
+					Else
+						sTerm = s.Substring(iLeft, iPosSon - iLeft)
+					End If
+				End While
+				If iPosSon = -1 Then Exit While
+				stack.Push(s.Substring(iLeft, iPosSon - iLeft))
+				iLeft = iPosSon + 1
+				iPosSon = s.IndexOf("^", iLeft + 1)
+			End While
+			result = Term.parseTerm(s.Substring(iLeft))
+
+			' Without "^", parseTerm already applied the leading "-". With it, "-2^2" gives -4.
+			If stack.Count = 0 Then negate = False
+
+			For i As Integer = 0 To stack.Count - 1
+				result = Math.Pow(Term.parseTerm(stack.Pop()), result)
+			Next
+			If negate Then result = -result
+		Catch ex As Exception
+			' Raises message 2 unless one is already set, in which case the original exception is
+			' rethrown.
+			If Expression.errMsg = "" Then Term.RaiseError(2, s)
+			Throw
+		End Try
+		Return result
+	End Function
+
+End Module

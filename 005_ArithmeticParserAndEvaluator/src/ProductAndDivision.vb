@@ -1,0 +1,43 @@
+Imports System.Text.RegularExpressions
+
+Friend Module ProductAndDivision
+
+	Public Function ParseProductAndDivision(s As String) As Double
+		Dim first As Double = 1
+
+		' The capture group keeps each operator in the array, so "6/2*3" gives "6", "/", "2", "*",
+		' "3" and evaluates to 9.
+		Dim aTerms As String() = Regex.Split(s, "(?i)(\*|/|" & sLogical & ")", RegexOptions.IgnorePatternWhitespace)
+		For i As Integer = 0 To aTerms.Length - 1
+			Dim prod_or_div, fn_or_variable As Boolean
+			prod_or_div = False
+			fn_or_variable = False
+			If i <> 0 Then
+				If aTerms(i - 1) = "/" Then
+					prod_or_div = True
+				ElseIf i <> 0 AndAlso Regex.IsMatch(aTerms(i - 1), $"\b({sLogical})\b", RegexOptions.IgnoreCase) Then
+					fn_or_variable = True
+				End If
+			End If
+			' preserve fns_with(exp1^(exp2*exp3))
+			Dim sTerm As String = aTerms(i)
+			' Rejoins pieces until parentheses balance, so an operator inside parentheses does not
+			' split an operand.
+			While Regex.Matches(sTerm, "\(").Count <> Regex.Matches(sTerm, "\)").Count
+				i += 1
+				sTerm += aTerms(i)
+			End While
+			If fn_or_variable Then
+				Dim value As Double = Expression.ParseExpr(aTerms(i), Expression.vars)
+				first = EvalFns.EvalFn(aTerms(i - 1), New Double() {first}, value)
+			Else
+				If Not prod_or_div Then first *= Power.ParsePower(sTerm) Else first /= Power.ParsePower(sTerm)
+				If Not Regex.IsMatch(s, "[^-\d\.,*/\s]") AndAlso i > 0 Then Term.AddToUsedVars(s, first)
+				' Skips the operator; the next pass reads it at i - 1.
+				i += 1
+			End If
+		Next
+		Return first
+	End Function
+
+End Module

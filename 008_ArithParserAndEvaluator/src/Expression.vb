@@ -1,0 +1,34 @@
+Public Module Expression
+
+    Public errMsg As String
+
+    ''' <summary>
+    ''' Variables names and expressions used for them
+    ''' </summary>
+    Public _usedVariables As Dictionary(Of String, List(Of String))
+
+    ''' <summary>
+    ''' Variables and values stored
+    ''' </summary>
+    Public vars As Dictionary(Of String, Double)
+
+    ''' <summary>
+    ''' Only a non-empty dictionary replaces the stored variable table. Passing Nothing or an empty
+    ''' dictionary keeps the values from earlier calls.
+    ''' </summary>
+    Public Function Eval(ByVal s As String, Optional ByVal dicVariableValue As Dictionary(Of String, Double) = Nothing) As Double
+        s = s.Trim()
+
+        If dicVariableValue IsNot Nothing AndAlso dicVariableValue.Count > 0 Then
+            vars = dicVariableValue
+        End If
+
+        ' A leading minus is removed and the rest of the expression is negated as a whole.
+        If s.StartsWith("-") Then
+            Return -parseTerm(s.Substring(1).Trim())
+        Else
+            Return parseTerm(s)
+        End If
+    End Function
+
+End Module
