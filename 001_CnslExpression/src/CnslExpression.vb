@@ -91,6 +91,7 @@ Class AtomicExpression
 End Class
 
 Partial Class Factors
+    Public terms As List(Of Factor)
     Public Shared Function parseFactors(ByVal s As String) As Factors
         Dim ret As Factors
         Dim a() As String = s.Split("*")
@@ -336,4 +337,5 @@ Partial Public Class MathExpression
         Return expression.ToString()
     End Function
     Public ReadOnly Property sMathExpression As String
+    Friend expression As AtomicExpression
 End Class

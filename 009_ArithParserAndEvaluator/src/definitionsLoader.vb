@@ -6,7 +6,7 @@ Public Module definitionsLoader
     ''' This relative path is resolved against the current working directory.
     ''' </summary>
     Friend xmPath As String = "definitions.xml"
-    Friend errMsg As String = ""
+    Private errMsg As String = ""
 
     ''' <summary>
     ''' Quick find for matching variable names and their general unit.
