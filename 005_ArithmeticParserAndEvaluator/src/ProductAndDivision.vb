@@ -29,7 +29,7 @@ Friend Module ProductAndDivision
 			End While
 			If fn_or_variable Then
 				Dim value As Double = Expression.ParseExpr(aTerms(i), Expression.vars)
-				first = EvalFns.EvalFn(aTerms(i - 1), New Double() {first}, value)
+				first = EvalFns.EvalFn(aTerms(i - 1), New Double() {value}, first)
 			Else
 				If Not prod_or_div Then first *= Power.ParsePower(sTerm) Else first /= Power.ParsePower(sTerm)
 				If Not Regex.IsMatch(s, "[^-\d\.,*/\s]") AndAlso i > 0 Then Term.AddToUsedVars(s, first)

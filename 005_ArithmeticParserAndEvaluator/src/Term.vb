@@ -55,8 +55,8 @@ Friend Module Term
 		Else
 			Dim n As Double = value
 			Dim i As Double
-			Dim factorial As Double = n
-			Dim r As Double = n - 1
+			Dim factorial As Double = 1
+			Dim r As Double = n
 
 			For i = r To 1 Step -1
 				factorial = factorial * i

@@ -17,10 +17,10 @@ Module Program
         '===============Test and Simple Example================
         vars = New Dictionary(Of String, Double)()
 
-        ' This reads errMsg before Eval runs, so it holds the message left by any earlier call.
-        sql = ArithmeticParserAndEvaluator.Expression.errMsg
         s = "(1+2)+sin(3)*_2_1,1!-max(1,2,3)+sqrt(8,25^678*log(fact(7))+cos(4,7,9)"
         result = ArithmeticParserAndEvaluator.Expression.Eval(s)
+        ' Read after Eval, so it holds the reason this evaluation failed.
+        sql = ArithmeticParserAndEvaluator.Expression.errMsg
         ' A NaN result is reported as a failed evaluation. Any other value is printed.
         If Double.IsNaN(result) Then
             Console.WriteLine(String.Concat(s, " not correctly evaluated. ", sql))

@@ -92,7 +92,7 @@ Friend Module ProductAndDivision
 
             If logical Then
                 Dim value As Double = ParseExpr(collection(i), vars)
-                result = EvalFn(collection(i - 1), {result}, value)
+                result = EvalFn(collection(i - 1), {value}, result)
             Else
                 If Not div Then
                     result *= ParsePower(term)
@@ -206,9 +206,9 @@ Friend Module Term
         If value < 0 Then
             RaiseError(15, s)
         Else
-            Dim result As Double = value
+            Dim result As Double = 1
 
-            For index As Double = result - 1 To 1 Step -1
+            For index As Double = value To 1 Step -1
                 result *= index
             Next
 
