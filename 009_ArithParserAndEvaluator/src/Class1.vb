@@ -45,7 +45,7 @@ Public Module Expression
                     Not Regex.IsMatch(term, "[-+*/^]$", RegexOptions.IgnorePatternWhitespace) AndAlso
                         Regex.Matches(term, "\(").Count = Regex.Matches(term, "\)").Count Then
                     Dim d As Double
-                    If Double.TryParse(term, Us, d) Then
+                    If Double.TryParse(term, NumberStyles.Float Or NumberStyles.AllowThousands, Us, d) Then
                         result += d
                     Else
                         result += ParseProductAndDivision(term)
@@ -173,7 +173,7 @@ Friend Module Term
         s = Regex.Replace(s, "^(\s*[-+]\s*)", "")      ' remove initial signs from term
         Dim num As Match = Regex.Match(s, "^(\s*(?<num>[^\s!]+))")
         If num.Success AndAlso
-            Double.TryParse(num.Groups("num").Value.Trim, Us, result) Then
+            Double.TryParse(num.Groups("num").Value.Trim, NumberStyles.Float Or NumberStyles.AllowThousands, Us, result) Then
             s = s.Replace(num.Groups("num").Value, "")      ' remove initial number from term
         End If
         Dim name As Match = Regex.Match(s, "^(?<name>[_a-zA-Z]\w*)", RegexOptions.IgnorePatternWhitespace)

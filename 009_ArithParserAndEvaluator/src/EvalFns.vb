@@ -59,7 +59,7 @@ Public Module EvalFns
                 For i As Integer = 0 To params.Count - 1
                     ' Plain numbers are parsed with us, and anything else is evaluated as a nested
                     ' expression.
-                    If Not Double.TryParse(params(i), us, args(i)) Then
+                    If Not Double.TryParse(params(i), NumberStyles.Float Or NumberStyles.AllowThousands, us, args(i)) Then
                         args(i) = ParseExpr(params(i), vars)
                     End If
                 Next
