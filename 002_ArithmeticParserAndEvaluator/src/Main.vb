@@ -2,7 +2,7 @@ Imports ParserNetNs
 
 Module Main
     <STAThread()>
-    Public Sub d(args() As String)
+    Public Sub Main(args() As String)
         Application.EnableVisualStyles()
         ' Must run before any window is created, or it throws.
         Application.SetCompatibleTextRenderingDefault(False)
