@@ -26,6 +26,7 @@ Public Class Dlg_Arguments
         Try
             sArguments = ""
             Dim vars As New Dictionary(Of String, String)
+            If Expression.vars Is Nothing Then Expression.vars = New Dictionary(Of String, Double)
             For r = 0 To dtParams.Rows.Count - 1
                 Dim uValues As Object() = dtParams.Rows(r).ItemArray
                 Dim sValue As String = uValues(1)
@@ -36,7 +37,7 @@ Public Class Dlg_Arguments
                 Dim rVar As Double
                 ' Parsing uses Form1.us rather than the current culture. When a row fails, the
                 ' dialog stays open, but the rows before it are already stored in Expression.vars.
-                If Double.TryParse(uValues(1), Form1.us, rVar) Then
+                If Double.TryParse(uValues(1), NumberStyles.Float Or NumberStyles.AllowThousands, Form1.us, rVar) Then
                     Expression.vars(uValues(0)) = rVar
                     vars.Add(uValues(0), uValues(1))
                 Else

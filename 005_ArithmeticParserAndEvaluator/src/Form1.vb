@@ -91,6 +91,7 @@ Public Class Form1
                 fields(0) = fields(0).Remove(en, 1)
                 Dim words As String() = Split(fields(0), ",")
                 Dlg_Arguments.dtParams = New DataTable
+                Call Dlg_Arguments.Init()
                 For i As Integer = 0 To words.Length - 1
                     Dim row As DataRow = Dlg_Arguments.dtParams.NewRow()
                     ' Single quotes are doubled so that a name with a quote stays a valid literal
@@ -127,7 +128,7 @@ Public Class Form1
                     ' Only the first space-separated token is parsed, so "9.81 m/s2" yields 9.81;
                     ' rows whose first token is not a number, such as functions, are skipped.
                     Dim sDefs() As String = sDef.Split(" ")
-                    If Not Double.TryParse(sDefs(0), us, valor) Then Continue For
+                    If Not Double.TryParse(sDefs(0), NumberStyles.Float Or NumberStyles.AllowThousands, us, valor) Then Continue For
                     ' The vars dictionary is kept between calculations, so existing keys are
                     ' overwritten to make edited definitions take effect.
                     If Not vars.Keys.Contains(sVar) Then
