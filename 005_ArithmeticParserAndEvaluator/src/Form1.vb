@@ -90,7 +90,6 @@ Public Class Form1
                 ' the message in the status bar.
                 fields(0) = fields(0).Remove(en, 1)
                 Dim words As String() = Split(fields(0), ",")
-                Dlg_Arguments.dtParams = New DataTable
                 Call Dlg_Arguments.Init()
                 For i As Integer = 0 To words.Length - 1
                     Dim row As DataRow = Dlg_Arguments.dtParams.NewRow()
