@@ -49,9 +49,9 @@ Public Class ProgramsTests
         Assert.Contains("'physics' area constants:", lines)
         Assert.Contains("'mathematics' area constants:", lines)
         Assert.Contains("g: 9.81", lines)
-        Assert.Contains("sqrt(-1)**ERROR** " & "The square root of a negative number is not defined.", output)
+        Assert.Contains("sqrt(-1)**ERROR** The square root of a negative number is not defined.", output)
         Assert.Contains("gcd(2.5,4)**ERROR** GCD arguments should be integers.", output)
-        Assert.Contains("z+1**ERROR** " & "The variable 'z' is not defined.", output)
+        Assert.Contains("z+1**ERROR** The variable 'z' is not defined.", output)
         Assert.Contains("sqrt(2*g*10)14.007141035914502", output)
         ' Redirected, the columns run together: expression, result, then the first note.
         Assert.Contains(".2*(3+x)8x = 1", output)
