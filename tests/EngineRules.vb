@@ -17,12 +17,14 @@ Partial Public Class EngineRules
         Assert.Equal(14.0, Eval("2+3*4"))
         Assert.Equal(-21.0, Eval("3*-6-(1+2)"))
         Assert.Equal(-4.0, Eval("-2^2"))
+        Assert.Equal(-27.0, Eval("-3^3"))
         Assert.Equal(1600 / 3227.1742677852644, Eval("1600/((1-(1+1/4)^30)/(1-(1+1/4)))"), 9)
     End Sub
 
     <Fact>
     Public Sub PowersAreRightAssociative()
         Assert.Equal(512.0, Eval("2^3^2"))
+        Assert.Equal(64.0, Eval("(2^2)^3"))
     End Sub
 
     <Fact>
@@ -45,11 +47,29 @@ Partial Public Class EngineRules
     End Sub
 
     <Fact>
+    Public Sub FunctionsWithOneArgument()
+        Assert.Equal(Math.Atan(1), Eval("atan(1)"))
+        Assert.Equal(2.0, Eval("floor(2.5)"))
+        Assert.Equal(-Math.PI, EvalFns.ExtractFunctionAndCallEval("-pi", "pi", 0))
+    End Sub
+
+    <Fact>
+    Public Sub VariablesAreReadByTheirName()
+        Dim vars As New Dictionary(Of String, Double) From {{"x", 3}, {"cost", 2}}
+        Assert.Equal(4.0, Eval("x + 1", vars))
+        Assert.Equal(6.0, Eval("x!", vars))
+        Assert.Equal(4.0, Eval("cost*2", vars))
+    End Sub
+
+    <Fact>
     Public Sub LogicalOperatorsAndMod()
         Assert.Equal(2.0, Eval("6 and 3"))
         Assert.Equal(7.0, Eval("6 or 3"))
         Assert.Equal(4.0, Eval("7 xor 3"))
         Assert.Equal(1.0, Eval("7 mod 3"))
+        Assert.Equal(6.0, Eval("7 and (2*3)"))
+        Assert.Equal(4.0, Eval("6 and 3*2"))
+        Assert.Equal(-6.0, Eval("not(5)"))
     End Sub
 
     <Fact>
@@ -59,6 +79,7 @@ Partial Public Class EngineRules
         Assert.True(Double.IsNaN(Eval("1+2)")))
         Assert.Equal(String.Format(Msg.GetMessage(1), "1+2)") & Msg.GetMessage(17), Expression.errMsg)
         AssertError("  ", 13)
+        AssertError("2*", 3, "2*")
     End Sub
 
     <Fact>

@@ -32,7 +32,8 @@ Public Module EvalFns
                 If iFrom > -1 AndAlso iTo > iFrom Then
                     sExpr = sExpr.Remove(iTo, 1).Remove(iFrom, 1)
                 ElseIf sExpr = "" Then
-                    value = EvalFn(s, a, value)
+                    value = EvalFn(sFn, a, value)
+                    If bIsNegative Then value = -value
                     Return value
                 End If
                 Dim argList As New List(Of String)
@@ -81,7 +82,7 @@ Public Module EvalFns
     Public Function EvalFn(sFunction As String, args As Double(), value As Double) As Double
         Try
             sFunction = sFunction.ToLower
-            If Not args Is Nothing AndAlso "atan2|pow|round|gcd|lcm".IndexOf(sFunction) > -1 Then
+            If Not args Is Nothing AndAlso "atan2|pow|round|gcd|lcm".Split("|"c).Contains(sFunction) Then
                 If args.Length < 2 Then
                     Term.RaiseError(5, sFunction)
                 End If
@@ -120,6 +121,8 @@ Public Module EvalFns
                         value = Not (CLng(value) Or CLng(args(0)))
                     Case "xnor"
                         value = Not (CLng(value) Xor CLng(args(0)))
+                    Case "not"
+                        value = Not CLng(args(0))
                 End Select
                 Return value
             End If

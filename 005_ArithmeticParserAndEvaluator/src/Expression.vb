@@ -51,6 +51,8 @@ Public Module Expression
 					str = ""
 				End If
 			Next
+			' Text left over here ends in an operator, as in "2*": it has no value.
+			If str <> "" Then Term.RaiseError(3, s)
 		Catch ex As Exception
 			If errMsg = "" Then errMsg = ex.Message
 			Return Double.NaN

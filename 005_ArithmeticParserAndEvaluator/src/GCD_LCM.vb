@@ -38,7 +38,7 @@ Module GCD_LCM
         If a = 0 OrElse b = 0 Then Return 0
         If a <> Math.Floor(a) OrElse b <> Math.Floor(b) Then
             Expression.errMsg = String.Format(Msg.GetMessage(18), "LCM") '"{0} arguments should be integers."
-            Throw New Exception("LCM arguments should be integers.")
+            Throw New Exception(Expression.errMsg)
         End If
         ' lcm(12,15) = 180\3 = 60, then lcm(60,30) = 1800\30 = 60. A result above Integer.MaxValue
         ' throws on return.

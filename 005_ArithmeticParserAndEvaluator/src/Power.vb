@@ -18,7 +18,7 @@ Friend Module Power
 			While iPosSon > -1
 				sTerm = s.Substring(iLeft, iPosSon - iLeft)
 				While Regex.Matches(sTerm, "\(").Count <> Regex.Matches(sTerm, "\)").Count
-					iPosSon = s.IndexOf(")", iPosSon + 1)
+					iPosSon = s.IndexOf("^", iPosSon + 1)
 					If iPosSon = -1 Then
 						Exit While
 					Else
@@ -36,7 +36,8 @@ Friend Module Power
 			If stack.Count = 0 Then negate = False
 
 			For i As Integer = 0 To stack.Count - 1
-				result = Math.Pow(Term.parseTerm(stack.Pop()), result)
+				' The first base's minus sign is applied to the whole power below: -3^3 is -(3^3).
+				result = Math.Pow(If(stack.Count = 1 AndAlso negate, -1, 1) * Term.parseTerm(stack.Pop()), result)
 			Next
 			If negate Then result = -result
 		Catch ex As Exception

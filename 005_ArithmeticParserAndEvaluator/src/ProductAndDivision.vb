@@ -7,7 +7,7 @@ Friend Module ProductAndDivision
 
 		' The capture group keeps each operator in the array, so "6/2*3" gives "6", "/", "2", "*",
 		' "3" and evaluates to 9.
-		Dim aTerms As String() = Regex.Split(s, "(?i)(\*|/|" & sLogical & ")", RegexOptions.IgnorePatternWhitespace)
+		Dim aTerms As String() = Regex.Split(s, "(?i)(\*|/|\b(?:" & sLogical & ")\b)", RegexOptions.IgnorePatternWhitespace)
 		For i As Integer = 0 To aTerms.Length - 1
 			Dim prod_or_div, fn_or_variable As Boolean
 			prod_or_div = False
@@ -21,6 +21,7 @@ Friend Module ProductAndDivision
 			End If
 			' preserve fns_with(exp1^(exp2*exp3))
 			Dim sTerm As String = aTerms(i)
+			Dim sOperator As String = If(i <> 0, aTerms(i - 1), "")
 			' Rejoins pieces until parentheses balance, so an operator inside parentheses does not
 			' split an operand.
 			While Regex.Matches(sTerm, "\(").Count <> Regex.Matches(sTerm, "\)").Count
@@ -28,14 +29,14 @@ Friend Module ProductAndDivision
 				sTerm += aTerms(i)
 			End While
 			If fn_or_variable Then
-				Dim value As Double = Expression.ParseExpr(aTerms(i), Expression.vars)
-				first = EvalFns.EvalFn(aTerms(i - 1), New Double() {value}, first)
+				Dim value As Double = Expression.ParseExpr(sTerm, Expression.vars)
+				first = EvalFns.EvalFn(sOperator, New Double() {value}, first)
 			Else
 				If Not prod_or_div Then first *= Power.ParsePower(sTerm) Else first /= Power.ParsePower(sTerm)
 				If Not Regex.IsMatch(s, "[^-\d\.,*/\s]") AndAlso i > 0 Then Term.AddToUsedVars(s, first)
-				' Skips the operator; the next pass reads it at i - 1.
-				i += 1
 			End If
+			' Skips the operator; the next pass reads it at i - 1.
+			i += 1
 		Next
 		Return first
 	End Function

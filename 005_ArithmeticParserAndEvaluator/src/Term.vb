@@ -20,7 +20,7 @@ Friend Module Term
 		Dim name As String
 		If match.Success Then
 			name = match.Groups("name").Value
-			If Regex.IsMatch(name, sFns, RegexOptions.IgnoreCase) Then
+			If Regex.IsMatch(name, "^(" & sFns & ")$", RegexOptions.IgnoreCase) Then
 				sign = ExtractFunctionAndCallEval(s, name, sign)
 
 				s = Regex.Replace(sOldTerm, "^\+", "", RegexOptions.IgnorePatternWhitespace)
@@ -78,7 +78,7 @@ Friend Module Term
 		Dim value As Double
 		Dim match As Match
 		match = Regex.Match(s, "\s*(?<sign>[-+*/^!])?\s*(?<var>\w)")
-		s = s.Substring(match.Groups("var").Index)
+		s = s.Substring(match.Groups("var").Index).TrimEnd("!"c, " "c)
 		If Expression.vars Is Nothing OrElse Not Expression.vars.ContainsKey(s) Then
 			RaiseError(8, s)
 			' RaiseError returns without throwing when errMsg is already set, so this throw keeps
@@ -133,7 +133,7 @@ Friend Module Term
 	''' Records each term text with its values. A value equal to its own text is not added.
 	''' </summary>
 	Public Sub AddToUsedVars(s As String, value As String)
-		If Regex.IsMatch(s, "^\([^()]+\)") Then s = s.Substring(1, s.Length - 2)
+		If Regex.IsMatch(s, "^\([^()]+\)$") Then s = s.Substring(1, s.Length - 2)
 		If Not Expression._usedVariables.ContainsKey(s) Then
 			Expression._usedVariables.Add(s, New List(Of String))
 		End If

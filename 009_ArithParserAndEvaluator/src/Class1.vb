@@ -54,6 +54,8 @@ Public Module Expression
                 End If
                 j += 1
             Loop While j < collection.Count
+            ' Text left over here ends in an operator, as in "2*": it has no value.
+            If term <> "" Then RaiseError(3, s)
         Catch ex As Exception
             ' Any failure returns NaN rather than throwing; errMsg keeps the first message
             ' recorded.
@@ -71,7 +73,7 @@ Friend Module ProductAndDivision
         Dim result As Double = 1
         ' The capture group keeps each operator as its own element, e.g. "6/2*3" gives "6", "/",
         ' "2", "*", "3"; the extra increment at the end of the loop skips the operator element.
-        Dim collection As String() = Regex.Split(s, "(?i)(\*|/|" & sLogical & ")", RegexOptions.IgnorePatternWhitespace)
+        Dim collection As String() = Regex.Split(s, "(?i)(\*|/|\b(?:" & sLogical & ")\b)", RegexOptions.IgnorePatternWhitespace)
 
         For i As Integer = 0 To collection.Length - 1
             Dim div = False
@@ -83,6 +85,7 @@ Friend Module ProductAndDivision
                 logical = True
             End If
             Dim term As String = collection(i)
+            Dim sOperator As String = If(i <> 0, collection(i - 1), "")
             ' A split can cut through a parenthesized group; following elements, including the
             ' operators between them, are rejoined until it balances.
             While Regex.Matches(term, "\(").Count <> Regex.Matches(term, "\)").Count     ' Join terms enclosed in parentheses
@@ -91,8 +94,8 @@ Friend Module ProductAndDivision
             End While
 
             If logical Then
-                Dim value As Double = ParseExpr(collection(i), vars)
-                result = EvalFn(collection(i - 1), {value}, result)
+                Dim value As Double = ParseExpr(term, vars)
+                result = EvalFn(sOperator, {value}, result)
             Else
                 If Not div Then
                     result *= ParsePower(term)
@@ -104,8 +107,8 @@ Friend Module ProductAndDivision
                 If Not Regex.IsMatch(s, "[^-\d\.,*/\s]") AndAlso i > 0 Then
                     AddToUsedVars(s, result.ToString(Us))
                 End If
-                i += 1
             End If
+            i += 1
         Next
         Return result
     End Function
@@ -125,11 +128,10 @@ Friend Module Power
             While iExp > -1     'the expression s can have more less than two exponent signs
                 Dim radicand As String = s.Substring(iRad, iExp - iRad)    ' Search first radicand
                 ' A "^" inside parentheses would split a group, so the radicand is extended to the
-                ' next ")" until it balances; with no closing ")" the whole text goes to
-                ' parseTerm.
+                ' next "^" until it balances; with none left the whole text goes to parseTerm.
                 While Regex.Matches(radicand, "\(").Count <> Regex.Matches(radicand, "\)").Count     ' Join terms enclosed in parentheses
-                    iExp = s.IndexOf(")", iExp + 1)    ' if iExp >-1 then the expression has a much probably an incomplete function
-                    If iExp = -1 Then Exit While    ' Search the end ')'
+                    iExp = s.IndexOf("^", iExp + 1)    ' the next "^" may follow the group's end
+                    If iExp = -1 Then Exit While
                     radicand = s.Substring(iRad, iExp - iRad)
                 End While
                 If iExp = -1 Then Exit While    'Invalid to exponent 
@@ -142,7 +144,8 @@ Friend Module Power
             While arrRadInd.Count <> 0  ' While the algorithm for evaluating exponents
                 Dim radicand As Double = parseTerm(arrRadInd.Pop())
                 Dim value As Double = result
-                result = Math.Pow(radicand, result)
+                ' The first radicand's minus sign is applied to the whole power below: -3^3 is -(3^3).
+                result = Math.Pow(If(arrRadInd.Count = 0 AndAlso negative, -radicand, radicand), result)
                 If arrRadInd.Count = 0 AndAlso negative Then
                     AddToUsedVars(radicand.ToString(Us) & "^" & value.ToString(Us), -result)
                 Else
@@ -179,7 +182,7 @@ Friend Module Term
         Dim name As Match = Regex.Match(s, "^(?<name>[_a-zA-Z]\w*)", RegexOptions.IgnorePatternWhitespace)
         If name.Success Then
             Dim sCadena = name.Groups("name").Value
-            If Regex.IsMatch(sCadena, sFns, RegexOptions.IgnoreCase) Then
+            If Regex.IsMatch(sCadena, "^(" & sFns & ")$", RegexOptions.IgnoreCase) Then
                 result = ExtractFunctionAndCallEval(s, sCadena, result)
                 s = Regex.Replace(originalTerm, "^\+", "", RegexOptions.IgnorePatternWhitespace)      ' remove initial signs from term
                 AddToUsedVars(s, If(negative, -1, 1) * result)
@@ -230,7 +233,7 @@ Friend Module Term
     ' If not exist, return NaN
     Public Function ExtractAndEvalVariable(s As String) As Double
         Dim sVarName As Match = Regex.Match(s, "\s*(?<sign>[-+*/^!])?\s*(?<var>\w)")
-        s = s.Substring(sVarName.Groups("var").Index)
+        s = s.Substring(sVarName.Groups("var").Index).TrimEnd("!"c, " "c)
 
         Dim result As Double
         ' An undefined name yields NaN and sets errMsg without throwing, so evaluation finishes
@@ -288,7 +291,7 @@ Friend Module Term
     Sub AddToUsedVars(s As String, value As String)
         ' A simple parenthesized key is stored without its outer parentheses, e.g. "(1+2)" as
         ' "1+2".
-        If Regex.IsMatch(s, "^\([^()]+\)") Then s = s.Substring(1, s.Length - 2)
+        If Regex.IsMatch(s, "^\([^()]+\)$") Then s = s.Substring(1, s.Length - 2)
         If Not _usedVariables.ContainsKey(s) Then _usedVariables.Add(s, New List(Of String))
         ' The key is created even when nothing is recorded; a value identical to its own text,
         ' such as "5" for "5", is not listed.

@@ -35,7 +35,8 @@ Public Module EvalFns
                 If iPosOpenPar > -1 AndAlso iPosClosePar > iPosOpenPar Then
                     t = t.Remove(iPosClosePar, 1).Remove(iPosOpenPar, 1)
                 ElseIf t = "" Then
-                    value = EvalFn(s, args, value)
+                    value = EvalFn(sFn, args, value)
+                    If bMinus Then value = -value
                     Return value
                 End If
                 Dim params As New List(Of String)
@@ -89,7 +90,7 @@ Public Module EvalFns
             ' Lowercasing lets every name match regardless of case in the Select blocks below.
             sFunction = sFunction.ToLower
             ' These names need at least two arguments.
-            If args IsNot Nothing AndAlso "atan2|pow|round|gcd|lcm".IndexOf(sFunction) > -1 Then
+            If args IsNot Nothing AndAlso "atan2|pow|round|gcd|lcm".Split("|"c).Contains(sFunction) Then
                 If args.Length < 2 Then Call RaiseError(5, sFunction)
             ElseIf sFunction = "max" OrElse sFunction = "min" Then
                 If args Is Nothing Then Call RaiseError(7, sFunction)
@@ -114,6 +115,7 @@ Public Module EvalFns
                     Case "nand" : value = Not (value And args(0))
                     Case "nor" : value = Not (value Or args(0))
                     Case "xnor" : value = Not (value Xor args(0))
+                    Case "not" : value = Not args(0)
                 End Select
                 Return value
             End If

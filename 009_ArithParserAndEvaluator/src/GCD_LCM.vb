@@ -61,7 +61,7 @@ Module GCD_LCM
         If a = 0 OrElse b = 0 Then Return 0
         If a <> Math.Floor(a) OrElse b <> Math.Floor(b) Then
             Expression.errMsg = String.Format(Msg.GetMessage(18), "LCM")
-            Throw New Exception("LCM arguments should be integers.")
+            Throw New Exception(Expression.errMsg)
         End If
         ' For 4 and 6 this gives 24 \ 2 = 12.
         Return Math.Abs(a * b) \ GCD(a, b)
