@@ -36,6 +36,7 @@ Module UserFns
         ' Every call overwrites userFunctions.xml in the working directory.
         Using xw As XmlWriter = XmlWriter.Create("userFunctions.xml")
             xw.WriteStartDocument()
+            xw.WriteStartElement("functions")
             For Each uf As UserFn In lstUsrFns
                 xw.WriteStartElement("function")
                 uf.ToXML(xw)

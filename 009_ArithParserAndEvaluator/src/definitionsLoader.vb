@@ -15,7 +15,7 @@ Public Module definitionsLoader
     ''' <param name="vars">Generic variable-expressions with units.</param>
     Public Sub LoadDefinitionsByArea(areaCode As String, ByRef vars As Dictionary(Of String, String))
         ' Static, so it survives between calls and keeps the first area that defined each id. A
-        ' later load of any area, including the same one, reports that id as a conflict.
+        ' later load of another area reports that id as a conflict.
         Static dict As New Dictionary(Of String, List(Of String))
         Try
             errMsg = ""
@@ -38,7 +38,7 @@ Public Module definitionsLoader
                 Dim xVal As XmlNode = node.SelectSingleNode("value")
                 If id IsNot Nothing AndAlso xVal IsNot Nothing Then
 
-                    If dict.ContainsKey(id) Then ' to solve variable name conflicts
+                    If dict.ContainsKey(id) AndAlso dict(id)(0) <> areaCode Then ' to solve variable name conflicts
                         ' Only the message is set here. The value below still overwrites the
                         ' earlier one, and the first area stays recorded.
                         errMsg = String.Format(Msg.GetMessage(11), id, areaCode, dict(id)(0))

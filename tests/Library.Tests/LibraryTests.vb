@@ -24,6 +24,16 @@ Partial Public Class EngineRules
     End Sub
 
     <Fact>
+    Public Sub UserFunctionsAreSavedTogether()
+        UserFns.Add("area", {"r"}, "pi*r^2")
+        UserFns.Add("speed", {"d", "t"}, "d/t")
+        UserFns.ToXML()
+        Dim saved As New Xml.XmlDocument()
+        saved.Load("userFunctions.xml")
+        Assert.Equal({"area", "speed"}, saved.SelectNodes("/*/function/function").Cast(Of Xml.XmlNode)().Select(Function(n) n.InnerText))
+    End Sub
+
+    <Fact>
     Public Sub Messages()
         Assert.Equal("The expression is empty.", Msg.GetMessage(13))
         Assert.Equal("Message 99 not found for language en-US.", Msg.GetMessage(99))
