@@ -6,7 +6,7 @@ Module ConstantsLoader
     ByRef vars As Dictionary(Of String, Double))
 
         ' Static, so it outlives each call and remembers the first area that defined each id
-        ' across all areas loaded.
+        ' across all areas loaded; loading that area again is no duplicate.
         Static constantsAreas As New Dictionary(Of String, List(Of String))
 
         Try
@@ -31,9 +31,9 @@ Module ConstantsLoader
                 valueNode = constantNode.SelectSingleNode("value")
 
                 ' Entries with no id, no value or a non-numeric value are skipped silently.
-                ' TryParse uses the current culture's decimal separator.
-                If id IsNot Nothing AndAlso valueNode IsNot Nothing AndAlso Double.TryParse(valueNode.InnerText, parsedValue) Then
-                    If constantsAreas.ContainsKey(id) Then
+                ' TryParse uses us, so "9.81" reads the same on every machine.
+                If id IsNot Nothing AndAlso valueNode IsNot Nothing AndAlso Double.TryParse(valueNode.InnerText, us, parsedValue) Then
+                    If constantsAreas.ContainsKey(id) AndAlso constantsAreas(id)(0) <> areaCode Then
                         Console.WriteLine($"{Msg.GetMessage(11)}", id, areaCode, constantsAreas(id)(0)) '"Warning: The constant with id = '{0}' is duplicated. There is a constant with the same id in the area '{1}'. This constant uses the value of the constant with the same id defined in the area '{2}'."
                     Else
                         constantsAreas(id) = New List(Of String)

@@ -29,7 +29,7 @@ Public Class Dlg_Arguments
             If Expression.vars Is Nothing Then Expression.vars = New Dictionary(Of String, Double)
             For r = 0 To dtParams.Rows.Count - 1
                 Dim uValues As Object() = dtParams.Rows(r).ItemArray
-                Dim sValue As String = uValues(1)
+                Dim sValue As String = uValues(1).ToString()
                 If sValue Is Nothing OrElse sValue.Trim = "" Then
                     status(String.Format(Msg.GetMessage(23), uValues(0)))
                     Return
@@ -58,6 +58,7 @@ Public Class Dlg_Arguments
 
         Catch ex As Exception
             status(ex.Message)
+            Return
         End Try
         DialogResult = DialogResult.OK
         Close()

@@ -84,8 +84,8 @@ Module Program
     End Sub
     Public Sub EvalAndDsp(vPos As Integer(), s As String, Optional ByRef nExample As Integer = 0)
         Try
-            ' Evaluated before anything is printed. An exception is swallowed below, so that line
-            ' prints nothing and the counter does not advance.
+            ' Evaluated before anything is printed. An exception is printed below, where the line
+            ' stops.
             Dim result As Double = SC.Eval(s, vars)
             If nExample > 0 Then
                 CursorLeft = vPos(0)
@@ -109,7 +109,7 @@ Module Program
             For i As Integer = 0 To SC._usedVariables.Count - 1
                 Dim key As String = SC._usedVariables.Keys(i)
                 If key(0) = "+" Then key = key.Substring(1)
-                Dim valuesList As List(Of String) = SC._usedVariables(key)
+                Dim valuesList As List(Of String) = SC._usedVariables.Values(i)
                 '-------------------------
                 'To avoid identical duplicate entries for the same variable
                 'only     when the same variable is listed with a different value is it placed on a separate line
@@ -129,7 +129,7 @@ Module Program
             Next
             WriteLine("")
         Catch ex As Exception
-
+            WriteLine("**ERROR** " & ex.Message)
         End Try
     End Sub
 

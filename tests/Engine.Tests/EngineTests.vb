@@ -15,13 +15,21 @@ Partial Public Class EngineRules
         Dim vars As New Dictionary(Of String, Double)
         Dim out As New IO.StringWriter()
         Dim stdout = Console.Out
+        Dim culture = Globalization.CultureInfo.CurrentCulture
         Console.SetOut(out)
+        ' Here a comma is the decimal separator; the file writes 9.81.
+        Globalization.CultureInfo.CurrentCulture = New Globalization.CultureInfo("de-DE")
         Try
             ConstantsLoader.LoadConstantsByArea("./constants.xml", "physics", vars)
             Assert.Equal(9.81, vars("g"))
-            Assert.Equal("", out.ToString())
             ConstantsLoader.LoadConstantsByArea("./constants.xml", "physics", vars)
-            Assert.Contains(String.Format(Msg.GetMessage(11), "g", "physics", "physics"), out.ToString())
+            Assert.Equal("", out.ToString())
+            Dim twoAreas = IO.Path.GetTempFileName()
+            IO.File.WriteAllText(twoAreas, "<constants><area code='a'><constant id='k'><value>1</value></constant></area><area code='b'><constant id='k'><value>2</value></constant></area></constants>")
+            ConstantsLoader.LoadConstantsByArea(twoAreas, "a", vars)
+            ConstantsLoader.LoadConstantsByArea(twoAreas, "b", vars)
+            Assert.Equal(String.Format(Msg.GetMessage(11), "k", "b", "a"), out.ToString().TrimEnd())
+            Assert.Equal(2.0, vars("k"))
             out.GetStringBuilder().Clear()
             Expression.errMsg = ""
             ConstantsLoader.LoadConstantsByArea("./constants.xml", "chemistry", vars)
@@ -29,6 +37,7 @@ Partial Public Class EngineRules
             Assert.Equal(String.Format(Msg.GetMessage(12), notFound), out.ToString().TrimEnd())
         Finally
             Console.SetOut(stdout)
+            Globalization.CultureInfo.CurrentCulture = culture
         End Try
     End Sub
 

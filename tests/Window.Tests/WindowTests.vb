@@ -59,7 +59,7 @@ Public Class WindowTests
         timer.Start()
     End Sub
 
-    Private Shared Sub EnterValue(dlg As Dlg_Arguments, row As Integer, value As String)
+    Private Shared Sub EnterValue(dlg As Dlg_Arguments, row As Integer, value As Object)
         Find(Of DataGridView)(dlg, "DgvParams").Rows(row).Cells(1).Value = value
     End Sub
 
@@ -111,6 +111,8 @@ Public Class WindowTests
                 Assert.Equal(1, Find(Of DataGridView)(dlg, "DgvParams").Rows.Cast(Of DataGridViewRow).Count(Function(r) Not r.IsNewRow))
                 Assert.Equal("k", Find(Of DataGridView)(dlg, "DgvParams").Rows(0).Cells(0).Value)
                 statuses.Add(Status(form))
+                ' A cell the user empties holds DBNull.
+                EnterValue(dlg, 0, DBNull.Value)
                 Click(dlg, "OK_Button")
                 statuses.Add(Status(dlg))
                 EnterValue(dlg, 0, "abc")
@@ -123,6 +125,21 @@ Public Class WindowTests
         Assert.Equal({"Message: " & Msg.GetMessage(8), "Message: " & String.Format(Msg.GetMessage(23), "k"), "Message: " & String.Format(Msg.GetMessage(22), "abc")}, statuses)
         Assert.StartsWith(" = 11" & vbCrLf, TopResult())
         Assert.Contains("k: 4.5", Definitions())
+    End Sub
+
+    <Fact>
+    Public Sub ARowThatFailsKeepsTheDialogOpen()
+        Dim results As New List(Of DialogResult)
+        WhenDialogShows(
+            Sub(dlg)
+                Dlg_Arguments.dtParams.Rows.Add("q", "1")
+                EnterValue(dlg, 0, "1")
+                Click(dlg, "OK_Button")
+                results.Add(dlg.DialogResult)
+                Click(dlg, "Cancel_Button")
+            End Sub)
+        Calculate("q+1")
+        Assert.Equal(DialogResult.None, results.Single())
     End Sub
 
     <Fact>
