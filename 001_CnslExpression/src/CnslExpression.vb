@@ -27,21 +27,44 @@ Public Class Global11
     ''' decimal separator.
     ''' </summary>
     Public Shared us As CultureInfo = New CultureInfo("en-US", True)
+
+    ''' <summary>
+    ''' Splits s at each sep that stands outside brackets and drops empty parts. With keepSep the
+    ''' separator starts the part after it, so a minus sign or an opening bracket stays with it.
+    ''' </summary>
+    Public Shared Function SplitOutsideBrackets(ByVal s As String, ByVal sep As Char, ByVal keepSep As Boolean) As String()
+        Dim parts As New List(Of String)
+        Dim bracket As Integer = 0
+        Dim beginPart As Integer = 0
+        For i As Integer = 0 To s.Length - 1
+            If bracket = 0 AndAlso s(i) = sep Then
+                parts.Add(s.Substring(beginPart, i - beginPart))
+                beginPart = If(keepSep, i, i + 1)
+            End If
+            If "([{".Contains(s(i)) Then bracket += 1
+            If ")]}".Contains(s(i)) Then bracket -= 1
+        Next
+        parts.Add(s.Substring(beginPart))
+        parts.RemoveAll(Function(p) p.Trim() = "")
+        Return parts.ToArray()
+    End Function
 End Class
 
 Class AtomicExpression
     Public terms As List(Of Factors)
     Public Shared Function parseExpression(ByVal s As String) As AtomicExpression
         Dim ret As AtomicExpression
-        Dim a() As String = s.Split("+")
+        Dim a() As String = Global11.SplitOutsideBrackets(s, "+"c, False)
         Dim len1 As Int32 = a.Length()
         Dim i As Int32
-        ' Splits on "-" only when the text has no "+".
+        ' Splits on "-" only when the text has no "+". Each part keeps its minus sign, and before a
+        ' name it becomes the factor -1, so "-ab" is -1*ab.
         If len1 = 1 Then
-            a = a(0).Split("-")
+            a = Global11.SplitOutsideBrackets(a(0), "-"c, True)
             len1 = a.Length()
         End If
         For i = 0 To len1 - 1
+            a(i) = RegularExpressions.Regex.Replace(a(i), "^-(?=[a-zA-Z])", "-1*")
             If i = 0 Then
                 ret = New AtomicExpression With {
                     .terms = New List(Of Factors) From {
@@ -94,16 +117,17 @@ Partial Class Factors
     Public terms As List(Of Factor)
     Public Shared Function parseFactors(ByVal s As String) As Factors
         Dim ret As Factors
-        Dim a() As String = s.Split("*")
+        Dim a() As String = Global11.SplitOutsideBrackets(s, "*"c, False)
         Dim len1 As Int32 = a.Length()
         Dim i As Int32
-        ' Falls back to splitting on "(" and then on ")" only when no "*" is present.
+        ' Falls back to splitting on "(" and then on ")" only when no "*" is present. A "(" stays
+        ' with its group, so "2(1+3)" gives the factors 2 and (1+3).
         If len1 = 1 Then
-            a = a(0).Split("(")
+            a = Global11.SplitOutsideBrackets(a(0), "("c, True)
             len1 = a.Length()
 
             If len1 = 1 Then
-                a = a(0).Split(")")
+                a = Global11.SplitOutsideBrackets(a(0), ")"c, False)
                 len1 = a.Length()
             End If
         End If
@@ -225,7 +249,7 @@ Class Factor
         Dim trimmedString As String = s.Trim()
 
         Dim ret As Factor = New Factor()
-        Dim a() As String = trimmedString.Split("^")
+        Dim a() As String = Global11.SplitOutsideBrackets(trimmedString, "^"c, False)
         Dim len1 As Int32 = a.Length()
         Dim i As Int32
         For i = 0 To len1 - 1
@@ -284,12 +308,12 @@ Partial Public Class MathExpression
                 Dim lastChar As Char = Nothing
 
                 If i <> beginTerm Then
-                    lastChar = trimmedString(i - 1)
+                    lastChar = trimmedString(beginTerm)
                 End If
 
                 If trimmedString.Substring(beginTerm, i - beginTerm) <> "" Then
-                    ' A segment ending in "*" or "^" does not start a new summand. Its factors
-                    ' join the last summand instead.
+                    ' A segment led by "*" or "^" does not start a new summand. Its factors join
+                    ' the last summand instead, or its term becomes the last factor's exponent.
                     If lastChar <> "*"c AndAlso lastChar <> "^"c Then
                         If ret.expression Is Nothing Then
                             ret.expression = AtomicExpression.parseExpression(trimmedString.Substring(beginTerm, i - beginTerm))
@@ -301,16 +325,18 @@ Partial Public Class MathExpression
                             Next
                         End If
                     Else
-                        Dim newFactors As Factors = Factors.parseFactors(trimmedString.Substring(beginTerm, i - beginTerm))
+                        Dim newFactors As Factors = Factors.parseFactors(trimmedString.Substring(beginTerm + 1, i - beginTerm - 1))
 
                         If ret.expression Is Nothing Then
                             ret.expression = New AtomicExpression With {
                                 .terms = New List(Of Factors)()
                             }
                             ret.expression.terms.Add(newFactors)
+                        ElseIf lastChar = "^"c Then
+                            Dim lastFactors As Factors = ret.expression.terms(ret.expression.terms.Count() - 1)
+                            lastFactors.terms(lastFactors.terms.Count() - 1).exponent = newFactors.terms.Item(0).term
                         Else
-                            ' Only the first factor of the new group is appended.
-                            ret.expression.terms(ret.expression.terms.Count() - 1).terms.Add(newFactors.terms.Item(0))
+                            ret.expression.terms(ret.expression.terms.Count() - 1).terms.AddRange(newFactors.terms)
                         End If
                     End If
 

@@ -19,12 +19,17 @@ Class Term
     Public variable As String
     Public expression As MathExpression
     Public tipo As Tipo
-    Public Shared Function parseTerm(s As String) As Term
+    Public Shared Function parseTerm(s As String, groups As List(Of AtomicExpression)) As Term
         Dim t = New Term
+        ' "{k}" stands for the k-th bracketed group that parseMathExpression set aside.
+        Dim group = Regex.Match(s, "^\+?\{(\d+)\}$")
         ' Invariant culture, so '2.5' reads as a number on every locale; a leading sign such as
         ' '-5' also parses here.
         If Double.TryParse(s, Global11.us, t.coefficient) Then
             t.tipo = Tipo.coefficient
+        ElseIf group.Success Then
+            t.expression = MathExpression.ofGroup(groups(CInt(group.Groups(1).Value)))
+            t.tipo = Tipo.MathExpression
         ElseIf Regex.IsMatch(s, "\w+") Then
             t.variable = s
             t.tipo = Tipo.variable
@@ -64,14 +69,16 @@ End Class
 Class Factor
     Public term As Term
     Public exponent As Term
+    ' Set when the factor follows a '/', so it divides the product.
+    Public divisor As Boolean
 
-    Public Shared Function parseFactor(s As String) As Factor
+    Public Shared Function parseFactor(s As String, groups As List(Of AtomicExpression)) As Factor
         Dim f = New Factor
         ' Only the first two pieces of the split are used: the base and one exponent.
         Dim sF = Split(s, "^")
-        f.term = Term.parseTerm(sF(0))
+        f.term = Term.parseTerm(sF(0), groups)
         If sF.Length > 1 Then
-            f.exponent = Term.parseTerm(sF(1))
+            f.exponent = Term.parseTerm(sF(1), groups)
         End If
         Return f
     End Function
@@ -93,13 +100,16 @@ End Class
 
 Class Factors
     Dim factorList As New List(Of Factor)
-    Public Shared Function parseFactors(s As String) As Factors
+    Public Shared Function parseFactors(s As String, groups As List(Of AtomicExpression)) As Factors
         Dim f = New Factors
         ' Split always returns at least one piece, so factorList is never empty and ToString can
-        ' drop the last '*'.
-        Dim Sts = Split(s, "*")
+        ' drop the first '*'. A '/' stays with its divisor, and a minus sign before a group becomes
+        ' the factor -1.
+        Dim Sts = Regex.Split(Regex.Replace(s, "^-(?=\{)", "-1*"), "(?=/)|\*")
         For Each st In Sts
-            f.factorList.Add(Factor.parseFactor(st))
+            Dim fa = Factor.parseFactor(st.TrimStart("/"c), groups)
+            fa.divisor = st.StartsWith("/")
+            f.factorList.Add(fa)
         Next
         Return f
     End Function
@@ -107,7 +117,7 @@ Class Factors
         Dim p = 1.0
 
         For Each f In factorList
-            p *= f.Eval()
+            If f.divisor Then p /= f.Eval() Else p *= f.Eval()
         Next
 
         Return p
@@ -116,17 +126,17 @@ Class Factors
         Dim s = ""
 
         For Each f In factorList
-            s += ($"{f}*")
+            s += If(f.divisor, "/", "*") & f.ToString()
         Next
 
-        Return s.Substring(0, s.Length - 1)
+        Return s.Substring(1)
     End Function
 End Class
 
 Class AtomicExpression
     Public terms As New List(Of Factors)
 
-    Public Shared Function parseExpression(s As String) As AtomicExpression
+    Public Shared Function parseExpression(s As String, groups As List(Of AtomicExpression)) As AtomicExpression
         Dim expression = New AtomicExpression
         ' Splits the text into runs of sign characters and runs of everything else. s must be
         ' non-empty, since m(0) is read without a check.
@@ -139,14 +149,14 @@ Class AtomicExpression
             ' '-5+6' gives '-5' and '+6'.
             If Not Regex.IsMatch(termText, "^[-+]$|[-+*/^]$") Then
                 If Not Regex.IsMatch(termText, "[-+*/^]$") Then
-                    expression.terms.Add(Factors.parseFactors(termText))
+                    expression.terms.Add(Factors.parseFactors(termText, groups))
                     termText = ""
                 End If
             End If
             termText += m(i).Value
         Next
         ' The remaining text is always added, so terms is never empty.
-        expression.terms.Add(Factors.parseFactors(termText))
+        expression.terms.Add(Factors.parseFactors(termText, groups))
         Return expression
     End Function
 
@@ -182,6 +192,15 @@ Public Class MathExpression
         End Get
     End Property
     Private Intervals As New List(Of Point)
+
+    ''' <summary>
+    ''' A bracketed group as an expression of its own, for the Term that stands for it.
+    ''' </summary>
+    Friend Shared Function ofGroup(group As AtomicExpression) As MathExpression
+        Dim result = New MathExpression
+        result.expressions.Add(group)
+        Return result
+    End Function
     Sub New(sMathExpression As String)
         Try
             ' The string is parsed only so that bad input raises here. The parsed result is not
@@ -202,14 +221,12 @@ Public Class MathExpression
         Dim m = Regex.Match(sNew, "\([^()]*\)", RegexOptions.IgnorePatternWhitespace)
         Do While m.Success
             Dim sT = m.Value.Substring(1, m.Value.Length - 2)
-            result.expressions.Add(AtomicExpression.parseExpression(sT))
+            result.expressions.Add(AtomicExpression.parseExpression(sT, result.expressions))
             Dim i1 = m.Index
             Dim i2 = i1 + m.Length - 1
-            'cancellazione
-            sNew = sNew.Remove(i2, 1)
-            sNew = sNew.Insert(i2, 1)
-            sNew = sNew.Remove(i1, 1)
-            sNew = sNew.Insert(i1, 1)
+            'cancellazione: the group gives way to "{k}", k being its index in expressions
+            sNew = sNew.Remove(i1, i2 - i1 + 1)
+            sNew = sNew.Insert(i1, "{" & (result.expressions.Count - 1) & "}")
             ' Intervals runs parallel to expressions. X is the start and Y the distance to the
             ' closing bracket, e.g. '(-5+6)' at index 3 gives (3, 5).
             result.Intervals.Add(New Point(i1, i2 - i1))
@@ -217,14 +234,14 @@ Public Class MathExpression
         Loop
 
         ' No balanced bracket pair remains here, so this last entry is the top level text.
-        result.expressions.Add(AtomicExpression.parseExpression(sNew))
+        result.expressions.Add(AtomicExpression.parseExpression(sNew, result.expressions))
         result.Intervals.Add(New Point(0, 0))
 
         Return result
     End Function
 
     Public Function Eval() As Double
-        ' Only the last, top level entry is evaluated.
+        ' Only the last, top level entry is evaluated; its "{k}" terms evaluate the groups.
         Dim d = expressions.Last.Eval()
         Return d
     End Function

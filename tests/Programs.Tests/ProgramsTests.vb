@@ -3,10 +3,20 @@ Imports System.IO
 ' Each console program is run as built, in its output folder, and its output is read.
 Public Class ProgramsTests
 
-    Private Shared Function Run(part As String, dll As String, input As String, Optional inTerminal As Boolean = False) As String
+    Private Shared Function OutputFolder(part As String) As String
         Dim outDir = New DirectoryInfo(AppContext.BaseDirectory)
         Dim root = outDir.Parent.Parent.Parent.Parent.Parent.FullName
-        Dim dir = Path.Combine(root, part, "src", "bin", outDir.Parent.Name, outDir.Name)
+        Return Path.Combine(root, part, "src", "bin", outDir.Parent.Name, outDir.Name)
+    End Function
+
+    ' The two early parsers share their names, so each built CnslExpression.dll is loaded on its own.
+    Private Shared Function Parse(part As String, text As String) As Object
+        Dim parser = Reflection.Assembly.Load(File.ReadAllBytes(Path.Combine(OutputFolder(part), "CnslExpression.dll")))
+        Return parser.GetType("CnslExpression.MathExpression").GetMethod("parseMathExpression").Invoke(Nothing, {text})
+    End Function
+
+    Private Shared Function Run(part As String, dll As String, input As String, Optional inTerminal As Boolean = False) As String
+        Dim dir = OutputFolder(part)
         ' A program that waits for keys needs a terminal: script gives it one.
         Dim info = If(inTerminal,
             New ProcessStartInfo("script", $"-qfc ""dotnet {dll}"" /dev/null"),
@@ -26,10 +36,18 @@ Public Class ProgramsTests
     <Fact>
     Public Sub CnslExpressionPrintsSampleParsedFormAndValue()
         Dim lines = Run("003_CnslExpression", "CnslExpression.dll", "").Split(Environment.NewLine, StringSplitOptions.RemoveEmptyEntries)
-        Assert.Equal(3, lines.Length)
-        Assert.Equal("-3*(-5+6)", lines(0))
-        Assert.NotEqual(lines(0), lines(1))
-        Assert.True(Double.TryParse(lines(2), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, Nothing))
+        Assert.Equal({"-3*(-5+6)", "-3*(-5+6)", "-3"}, lines)
+        Dim quotient = Parse("003_CnslExpression", "6/3*2")
+        Assert.Equal("6/3*2", quotient.ToString())
+        Assert.Equal(4.0, quotient.Eval())
+    End Sub
+
+    <Fact>
+    Public Sub EarlyParserReadsProductsPowersDifferencesAndGroups()
+        Assert.Equal(6.0, Parse("001_CnslExpression", "2*3").Eval())
+        Assert.Equal(8.0, Parse("001_CnslExpression", "2^3").Eval())
+        Assert.Equal(2.0, Parse("001_CnslExpression", "5-3").Eval())
+        Assert.Equal(21.0, Parse("001_CnslExpression", "(1+2)*(3+4)").Eval())
     End Sub
 
     <Theory>
