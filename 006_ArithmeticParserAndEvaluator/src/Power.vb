@@ -3,8 +3,8 @@ Imports System.Math
 Friend Module Power
 
     ''' <summary>
-    ''' Splits at the first '^'. The base and the exponent each go to parseTerm, not back through
-    ''' ParsePower.
+    ''' Splits at the first '^'. The base goes to parseTerm and the exponent back through ParsePower,
+    ''' so "2^3^2" is 2^9.
     ''' </summary>
     Friend Function ParsePower(s As String) As Double
         'Power has highest precedence
@@ -18,7 +18,7 @@ Friend Module Power
             Dim temp As String = s.Substring(0, nposPower)
             s = s.Substring(nposPower + 1)
             Dim baseValue As Double = parseTerm(temp)
-            Dim exponent As Double = parseTerm(s)
+            Dim exponent As Double = ParsePower(s)
             ' Records the text as written, e.g. "2^3" (value 8), under "Power".
             AddToUsedVars("Power", temp & "^" & s)
             Return (Math.Pow(baseValue, exponent))

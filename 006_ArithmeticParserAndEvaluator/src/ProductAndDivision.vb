@@ -6,15 +6,15 @@ Friend Module ProductAndDivision
         Dim nposProduct, nposDivision As Integer
         Dim temp As String
 
-        ' InStr is 1-based and returns 0 when the character is absent.
-        nposProduct = InStr(s, "*")
-        nposDivision = InStr(s, "/")
+        ' InStrRev finds the last one, is 1-based and returns 0 when the character is absent.
+        nposProduct = InStrRev(s, "*")
+        nposDivision = InStrRev(s, "/")
 
         'treat multiplication and / or division
         While ((nposProduct > 0) OrElse (nposDivision > 0))
-            ' Takes '*' when it comes before '/', or when there is no '/'. For "2*3/4" this gives
-            ' 2 * ("3/4") = 1.5.
-            If ((nposProduct < nposDivision) AndAlso (nposProduct > 0)) OrElse (nposDivision = 0) Then
+            ' Splits at the last operator, so the left side groups first: "2*3/4" gives ("2*3") / 4
+            ' = 1.5, and "8/2*2" gives ("8/2") * 2 = 8.
+            If nposProduct > nposDivision Then
                 ' Converts the 1-based position: the text before the operator, then the text after
                 ' it.
                 temp = s.Substring(0, nposProduct - 1)

@@ -21,8 +21,8 @@ Friend Module Term
         ' trim  the parentheses if any:
         If (s.Chars(0) = "("c AndAlso
             s.Chars(s.Length - 1) = ")"c) Then
-            ' Strips exactly one outer pair, e.g. "(3)" becomes "3".
-            s = s.Substring(1, s.Length - 2)
+            ' Strips exactly one outer pair and evaluates what it held, e.g. "(1+2)" gives 3.
+            Return Expression.ParseExpr(s.Substring(1, s.Length - 2))
         End If
 
         ' if the string s is the name of a variable, eval its value
@@ -50,7 +50,7 @@ Friend Module Term
             Else ' allow function that have Parenthesis in it
                 ' The function name is the text before the first '('.
                 Dim funName = s.Substring(0, nposOpenParenthesis)
-                Dim fn As Double = EvalFns.ExtractFunctionAndCallEval(s, funName, 0)
+                Dim fn As Double = EvalFns.ExtractFunctionAndCallEval(s, funName, parseTerm(s.Substring(nposOpenParenthesis)))
                 ' The whole call text is recorded under "Function", separately from the name
                 ' recorded in EvalFns.
                 AddToUsedVars("Function", s)
@@ -105,12 +105,12 @@ Friend Module Term
 
 
     ''' <summary>
-    ''' return the numerical value or 0 or the variable name
+    ''' return the variable's value as text, or s itself, such as a number or a function call
     ''' </summary>
     ''' <param name="s"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Friend Function ExtractAndEvalVariable(s As String) As Double
+    Friend Function ExtractAndEvalVariable(s As String) As String
 
         'If s doesn't contain variable
         'exception is any function is specified like aaaa(
@@ -122,7 +122,8 @@ Friend Module Term
             Return s
         End If
 
-        Return 0
+        If vars IsNot Nothing AndAlso vars.ContainsKey(s) Then Return vars(s).ToString("R", CultureInfo.InvariantCulture)
+        Return s
 
     End Function
 
