@@ -88,7 +88,7 @@ Public Module EvalFns
                 value = 1 / Math.Cos(args(0))
                 Return value
             Case "asec"
-                value = 1 / Math.Acos(args(0))
+                value = Math.Acos(1 / args(0))
                 Return value
             Case "sinh"
                 value = Math.Sinh(args(0))
@@ -111,8 +111,8 @@ Public Module EvalFns
             Case "log" 'Base: e
                 value = Math.Log(args(0))
                 Return value
-            Case "ln" 'Base: 10
-                value = Math.Log10(args(0))
+            Case "ln" 'Base: e
+                value = Math.Log(args(0))
                 Return value
             Case "sqrt"
                 value = Math.Sqrt(args(0))

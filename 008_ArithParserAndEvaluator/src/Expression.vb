@@ -23,9 +23,10 @@ Public Module Expression
             vars = dicVariableValue
         End If
 
-        ' A leading minus is removed and the rest of the expression is negated as a whole.
+        ' A leading minus is a subtraction from 0, handled like any other, so only the first
+        ' operand is negative: "-1+2" is 1.
         If s.StartsWith("-") Then
-            Return -parseTerm(s.Substring(1).Trim())
+            Return parseTerm("0" & s)
         Else
             Return parseTerm(s)
         End If

@@ -39,9 +39,10 @@ Module GCD_LCM
     End Function
 
     Public Function LCM(a As Double, b As Double) As Integer
+        If a = 0 OrElse b = 0 Then Return 0
         Dim gcdValue As Integer = GCD(a, b)
         ' Dividing before multiplying keeps the intermediate value small, e.g. LCM(4,6) = (4\2)*6
-        ' = 12. When both inputs are zero, the divisor is 0.
+        ' = 12. A zero input returned 0 above, so the divisor is never 0.
         Dim lcmValue As Integer = CInt((a \ gcdValue) * b)
         Return lcmValue
     End Function

@@ -7,7 +7,7 @@ Module Power
         For index As Integer = 0 To Phrase.Length - 1
 
             If Phrase.Chars(index) = "^"c Then
-                s = s.Substring(0, index) & "pow(" & Phrase.Substring(0, index) & "," & Phrase.Substring(index + 1).Trim() & ")" & Phrase.Substring(index + 1)
+                s = "pow(" & Phrase.Substring(0, index) & "," & Phrase.Substring(index + 1).Trim() & ")"
                 OpFound = True
             End If
 

@@ -11,19 +11,19 @@ Module ProductAndDivision
 
             If Phrase.Chars(index) = "^"c Then
 
-                s = s.Substring(0, index) & "mul(pw(" & Phrase.Substring(0, index) & "," & Phrase.Substring(index + 1).Trim() & "))" & Phrase.Substring(index + 1)
+                s = "mul(pw(" & Phrase.Substring(0, index) & "," & Phrase.Substring(index + 1).Trim() & "))"
                 OpFound = True
             End If
 
             If Phrase.Chars(index) = "*"c Then
 
-                s = s.Substring(0, index) & "mul(" & Phrase.Substring(0, index) & "," & Phrase.Substring(index + 1).Trim() & ")" & Phrase.Substring(index + 1)
+                s = "mul(" & Phrase.Substring(0, index) & "," & Phrase.Substring(index + 1).Trim() & ")"
                 OpFound = True
             End If
 
             If Phrase.Chars(index) = "/"c Then
 
-                s = s.Substring(0, index) & "div(" & Phrase.Substring(0, index) & "," & Phrase.Substring(index + 1).Trim() & ")" & Phrase.Substring(index + 1)
+                s = "div(" & Phrase.Substring(0, index) & "," & Phrase.Substring(index + 1).Trim() & ")"
                 OpFound = True
             End If
 

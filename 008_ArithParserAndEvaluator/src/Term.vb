@@ -18,7 +18,7 @@ Module Term
             Dim index As Integer
             For index = 0 To Phrase.Length - 1
                 If Phrase.Chars(index) = "!"c Then
-                    s = s.Substring(0, index) & "fact(" & Phrase.Substring(0, index) & ")" & Phrase.Substring(index + 1)
+                    s = "fact(" & Phrase.Substring(0, index) & ")" & Phrase.Substring(index + 1)
                     OpFound = True
                 End If
             Next
@@ -32,10 +32,13 @@ Module Term
 
         '----- Solve addition and subtraction
         s = extractMinuSign(s)
-        ' The text is split at the first '+' and both sides are evaluated recursively, so "1+2+3"
-        ' is computed as 1 + (2+3).
+        ' The text is split at the first '+' outside parentheses and both sides are evaluated
+        ' recursively, so "1+2+3" is computed as 1 + (2+3).
+        Dim depth As Integer = 0
         For i As Int32 = 0 To s.Length - 1
-            If s.Chars(i) = "+"c Then
+            If s.Chars(i) = "("c Then depth += 1
+            If s.Chars(i) = ")"c Then depth -= 1
+            If s.Chars(i) = "+"c AndAlso depth = 0 Then
                 Dim value1 = parseTerm(s.Substring(0, i).Trim())
                 Dim value2 = parseTerm(s.Substring(i + 1).Trim())
                 value = value1 + value2
@@ -123,7 +126,7 @@ Module Term
             vary = EvalFns.EvalFn(sName, Nothing, vary)
             If vary <> 0 Then
                 value = vary
-            ElseIf vars.ContainsKey(sName) Then
+            ElseIf vars IsNot Nothing AndAlso vars.ContainsKey(sName) Then
                 vary = vars.Item(sName)
                 value = vary
             Else ' Variable not defined
@@ -151,8 +154,8 @@ Module Term
 
     Public Function ExtractAndEvalInsideParentheses(ByVal s As String) As Double
         s = checkSign(s)
-        ' Parentheses inside double-quoted or single-quoted text are not counted. The last
-        ' character is never counted.
+        ' Parentheses inside double-quoted or single-quoted text are not counted. The count ends at 0
+        ' only when the first "(" closes at the last character.
         If s.Chars(0) = "("c AndAlso s.Chars(s.Length - 1) = ")"c Then
             '----------------- count balanced expressions
             Dim pc As Int32 = 0
@@ -164,7 +167,7 @@ Module Term
                     pc = pc + 1
                 End If
 
-                If s.Chars(index) = ")"c AndAlso index <> s.Length - 1 AndAlso Not Escaped AndAlso Not InnerSign Then
+                If s.Chars(index) = ")"c AndAlso Not Escaped AndAlso Not InnerSign Then
                     pc = pc - 1
                 End If
 
