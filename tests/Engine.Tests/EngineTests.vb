@@ -30,6 +30,7 @@ Partial Public Class EngineRules
             ConstantsLoader.LoadConstantsByArea(twoAreas, "b", vars)
             Assert.Equal(String.Format(Msg.GetMessage(11), "k", "b", "a"), out.ToString().TrimEnd())
             Assert.Equal(2.0, vars("k"))
+            IO.File.Delete(twoAreas)
             out.GetStringBuilder().Clear()
             Expression.errMsg = ""
             ConstantsLoader.LoadConstantsByArea("./constants.xml", "chemistry", vars)

@@ -132,6 +132,7 @@ Public Class WindowTests
         Dim results As New List(Of DialogResult)
         WhenDialogShows(
             Sub(dlg)
+                ' The same name twice: storing the second row throws.
                 Dlg_Arguments.dtParams.Rows.Add("q", "1")
                 EnterValue(dlg, 0, "1")
                 Click(dlg, "OK_Button")
