@@ -26,42 +26,42 @@ Public Module EvalFns
                 Dim sExpr As String = s.Substring(m.Index + m.Length)
                 Dim iFrom As Integer = sExpr.IndexOf("(")
                 Dim iTo As Integer = sExpr.LastIndexOf(")")
-                Dim a As Double() = New Double() {}
+                Dim args As Double() = New Double() {}
                 ' Only the outermost pair is stripped, so nested calls stay intact: "(-5,
                 ' -abs(-x))" becomes "-5, -abs(-x)".
                 If iFrom > -1 AndAlso iTo > iFrom Then
                     sExpr = sExpr.Remove(iTo, 1).Remove(iFrom, 1)
                 ElseIf sExpr = "" Then
-                    value = EvalFn(sFn, a, value)
+                    value = EvalFn(sFn, args, value)
                     If bIsNegative Then value = -value
                     Return value
                 End If
                 Dim argList As New List(Of String)
-                Dim iP0 As Integer = 0
+                Dim iStart As Integer = 0
                 Dim i As Integer = sExpr.IndexOf(",")
                 While i > -1
                     ' This is the bracket depth at this comma, and 1 means top level. In
                     ' "pow(x,2),cos(x)" the first comma has depth 2 and is skipped.
-                    Dim x =
+                    Dim depth =
                     Regex.Matches(sExpr.Substring(0, i), "\(").Count + 1 -
                       Regex.Matches(sExpr.Substring(0, i), "\)").Count
-                    If x = 1 Then
-                        argList.Add(sExpr.Substring(iP0, i - iP0))
-                        iP0 = i + 1
+                    If depth = 1 Then
+                        argList.Add(sExpr.Substring(iStart, i - iStart))
+                        iStart = i + 1
                     End If
                     i = sExpr.IndexOf(",", i + 1)
                 End While
                 ' The text after the last top-level comma is the final argument. With no commas,
                 ' the whole text is the only argument.
-                argList.Add(sExpr.Substring(iP0))
-                ReDim a(argList.Count - 1)
+                argList.Add(sExpr.Substring(iStart))
+                ReDim args(argList.Count - 1)
                 For i = 0 To argList.Count - 1
                     ' Plain numbers are taken directly. Anything else is evaluated recursively as
                     ' a sub-expression against Expression.vars.
-                    If Not Double.TryParse(argList(i), us, a(i)) Then _
-                    a(i) = Expression.ParseExpr(argList(i), Expression.vars)
+                    If Not Double.TryParse(argList(i), us, args(i)) Then _
+                    args(i) = Expression.ParseExpr(argList(i), Expression.vars)
                 Next
-                value = EvalFn(sFn, a, value)
+                value = EvalFn(sFn, args, value)
                 If bIsNegative Then value = -value
             Else
                 Term.RaiseError(14, sFn)

@@ -11,24 +11,24 @@ Friend Module Power
 		Try
 			Dim stack As New Stack(Of String)()
 			Dim iLeft As Integer = 0
-			Dim iPosSon As Integer = s.IndexOf("^")
+			Dim iPosPower As Integer = s.IndexOf("^")
 			Dim negate As Boolean = Regex.IsMatch(s, "^-", RegexOptions.IgnorePatternWhitespace)
 			Dim sTerm As String
 
-			While iPosSon > -1
-				sTerm = s.Substring(iLeft, iPosSon - iLeft)
+			While iPosPower > -1
+				sTerm = s.Substring(iLeft, iPosPower - iLeft)
 				While Regex.Matches(sTerm, "\(").Count <> Regex.Matches(sTerm, "\)").Count
-					iPosSon = s.IndexOf("^", iPosSon + 1)
-					If iPosSon = -1 Then
+					iPosPower = s.IndexOf("^", iPosPower + 1)
+					If iPosPower = -1 Then
 						Exit While
 					Else
-						sTerm = s.Substring(iLeft, iPosSon - iLeft)
+						sTerm = s.Substring(iLeft, iPosPower - iLeft)
 					End If
 				End While
-				If iPosSon = -1 Then Exit While
-				stack.Push(s.Substring(iLeft, iPosSon - iLeft))
-				iLeft = iPosSon + 1
-				iPosSon = s.IndexOf("^", iLeft + 1)
+				If iPosPower = -1 Then Exit While
+				stack.Push(s.Substring(iLeft, iPosPower - iLeft))
+				iLeft = iPosPower + 1
+				iPosPower = s.IndexOf("^", iLeft + 1)
 			End While
 			result = Term.parseTerm(s.Substring(iLeft))
 

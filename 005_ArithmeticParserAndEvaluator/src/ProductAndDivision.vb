@@ -3,20 +3,20 @@ Imports System.Text.RegularExpressions
 Friend Module ProductAndDivision
 
 	Public Function ParseProductAndDivision(s As String) As Double
-		Dim first As Double = 1
+		Dim result As Double = 1
 
 		' The capture group keeps each operator in the array, so "6/2*3" gives "6", "/", "2", "*",
 		' "3" and evaluates to 9.
 		Dim aTerms As String() = Regex.Split(s, "(?i)(\*|/|\b(?:" & sLogical & ")\b)", RegexOptions.IgnorePatternWhitespace)
 		For i As Integer = 0 To aTerms.Length - 1
-			Dim prod_or_div, fn_or_variable As Boolean
-			prod_or_div = False
-			fn_or_variable = False
+			Dim div, logical As Boolean
+			div = False
+			logical = False
 			If i <> 0 Then
 				If aTerms(i - 1) = "/" Then
-					prod_or_div = True
+					div = True
 				ElseIf i <> 0 AndAlso Regex.IsMatch(aTerms(i - 1), $"\b({sLogical})\b", RegexOptions.IgnoreCase) Then
-					fn_or_variable = True
+					logical = True
 				End If
 			End If
 			' preserve fns_with(exp1^(exp2*exp3))
@@ -28,17 +28,17 @@ Friend Module ProductAndDivision
 				i += 1
 				sTerm += aTerms(i)
 			End While
-			If fn_or_variable Then
+			If logical Then
 				Dim value As Double = Expression.ParseExpr(sTerm, Expression.vars)
-				first = EvalFns.EvalFn(sOperator, New Double() {value}, first)
+				result = EvalFns.EvalFn(sOperator, New Double() {value}, result)
 			Else
-				If Not prod_or_div Then first *= Power.ParsePower(sTerm) Else first /= Power.ParsePower(sTerm)
-				If Not Regex.IsMatch(s, "[^-\d\.,*/\s]") AndAlso i > 0 Then Term.AddToUsedVars(s, first)
+				If Not div Then result *= Power.ParsePower(sTerm) Else result /= Power.ParsePower(sTerm)
+				If Not Regex.IsMatch(s, "[^-\d\.,*/\s]") AndAlso i > 0 Then Term.AddToUsedVars(s, result)
 			End If
 			' Skips the operator; the next pass reads it at i - 1.
 			i += 1
 		Next
-		Return first
+		Return result
 	End Function
 
 End Module

@@ -4,7 +4,7 @@ Friend Module Term
 
 	Public Function parseTerm(s As String) As Double
 		Dim sOldTerm As String = s 'keep the old term
-		Dim sign As Double
+		Dim result As Double
 		Dim negate As Boolean
 		negate = Regex.IsMatch(s, "^-", RegexOptions.IgnorePatternWhitespace)
 		Dim match As Match
@@ -12,7 +12,7 @@ Friend Module Term
 
 		'test if the string is a number
 		match = Regex.Match(s, "^(\s*(?<num>[^\s!]+))")
-		If match.Success AndAlso Double.TryParse(match.Groups("num").Value.Trim(), Global11.us, sign) Then
+		If match.Success AndAlso Double.TryParse(match.Groups("num").Value.Trim(), Global11.us, result) Then
 			s = s.Replace(match.Groups("num").Value, "")
 		End If
 
@@ -21,28 +21,28 @@ Friend Module Term
 		If match.Success Then
 			name = match.Groups("name").Value
 			If Regex.IsMatch(name, "^(" & sFns & ")$", RegexOptions.IgnoreCase) Then
-				sign = ExtractFunctionAndCallEval(s, name, sign)
+				result = ExtractFunctionAndCallEval(s, name, result)
 
 				s = Regex.Replace(sOldTerm, "^\+", "", RegexOptions.IgnorePatternWhitespace)
-				AddToUsedVars(s, (If(negate, -1, 1)) * sign)
+				AddToUsedVars(s, (If(negate, -1, 1)) * result)
 			Else
-				sign = ExtractAndEvalVariable(s)
+				result = ExtractAndEvalVariable(s)
 			End If
 		Else
-			If s.IndexOf("(") > -1 Then sign = ExtractAndEvalInsideParentheses(s)
+			If s.IndexOf("(") > -1 Then result = ExtractAndEvalInsideParentheses(s)
 		End If
 
 		' Comprueba el número de ! al final
 		Dim m As Match = Regex.Match(s, "(!+)$", RegexOptions.IgnorePatternWhitespace)
 		s = s.Replace("!", "")
 		For i As Integer = 1 To m.Length
-			Dim cadena As String = sign.ToString() & "!"
-			sign = EvalFactorial(cadena, sign)
+			Dim term As String = result.ToString() & "!"
+			result = EvalFactorial(term, result)
 		Next
 		' The sign is applied after the factorial, so "-3!" is -6 and not a negative-factorial
 		' error.
-		If negate Then sign = -sign
-		Return sign
+		If negate Then result = -result
+		Return result
 	End Function
 
 	''' <summary>
@@ -53,12 +53,10 @@ Friend Module Term
 		If value < 0 Then
 			RaiseError(15, s)
 		Else
-			Dim n As Double = value
 			Dim i As Double
 			Dim factorial As Double = 1
-			Dim r As Double = n
 
-			For i = r To 1 Step -1
+			For i = value To 1 Step -1
 				factorial = factorial * i
 			Next
 
@@ -97,16 +95,16 @@ Friend Module Term
 	''' </summary>
 	Public Function ExtractAndEvalInsideParentheses(s As String) As Double
 		Dim value As Double
-		Dim result As String = ""
+		Dim origin As String = ""
 		While True
-			result = s
-			Dim m As Match = Regex.Match(result, "(\-)?\((?<in>[^()]*)\)", RegexOptions.IgnorePatternWhitespace) ' Extrae lo que esta en ()
+			origin = s
+			Dim m As Match = Regex.Match(origin, "(\-)?\((?<in>[^()]*)\)", RegexOptions.IgnorePatternWhitespace) ' Extrae lo que esta en ()
 			If m.Success Then
 				value = Expression.ParseExpr(m.Groups("in").Value, Expression.vars)
 				If m.Value.StartsWith("-") Then value = -value
 				s = $"{s.Substring(0, m.Index)}{value}{s.Substring(m.Index + m.Length)}" _
 					.Replace("+-", "-")
-				AddToUsedVars(result, s)
+				AddToUsedVars(origin, s)
 			Else
 				Exit While
 			End If
