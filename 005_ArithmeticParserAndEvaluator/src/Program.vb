@@ -48,13 +48,13 @@ Module Program
             "4.5!"
         }
         ' Start columns for the #, Expression, Result and Notes fields.
-        Dim AndColPos As Integer() = New Integer() {0, 4, 15, 35}
-        DspTitle(AndColPos)
+        Dim colPos As Integer() = New Integer() {0, 4, 15, 35}
+        DspTitle(colPos)
 
         ' Passed ByRef, so numbering continues from the samples into user input.
         Dim nExample As Integer = 1
         For Each sample As String In samples
-            EvalAndDsp(AndColPos, sample, nExample)
+            EvalAndDsp(colPos, sample, nExample)
         Next
 
         'Loop to process the input expressions from the user
@@ -66,8 +66,8 @@ Module Program
             ' also exits.
             If userExpression = "" Then Exit While
 
-            DspTitle(AndColPos)
-            EvalAndDsp(AndColPos, userExpression, nExample)
+            DspTitle(colPos)
+            EvalAndDsp(colPos, userExpression, nExample)
         End While
     End Sub
 
