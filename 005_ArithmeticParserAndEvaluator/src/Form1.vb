@@ -176,8 +176,8 @@ Public Class Form1
                 For Each strVarFn In _usedVariables
                     newRow(2) += vbCrLf & strVarFn.Key
                     heightReq += 18
-                    For Each asi In strVarFn.Value
-                        newRow(2) += " = " & asi
+                    For Each value In strVarFn.Value
+                        newRow(2) += " = " & value
                     Next
                 Next
                 ' Newest results go on top; the "#" value was already assigned by NewRow, so
