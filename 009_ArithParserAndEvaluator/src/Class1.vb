@@ -22,10 +22,10 @@ Public Module Expression
             End If
 
             ' Verify parenthesis
-            Dim i As Integer = Regex.Matches(s, "\(").Count
-            Dim l As Integer = Regex.Matches(s, "\)").Count
-            If i <> l Then
-                errMsg = String.Format(Msg.GetMessage(1), s) & If(i > l, Msg.GetMessage(16), Msg.GetMessage(17))
+            Dim nOpen As Integer = Regex.Matches(s, "\(").Count
+            Dim nClose As Integer = Regex.Matches(s, "\)").Count
+            If nOpen <> nClose Then
+                errMsg = String.Format(Msg.GetMessage(1), s) & If(nOpen > nClose, Msg.GetMessage(16), Msg.GetMessage(17))
                 Throw New Exception(errMsg)
             End If
             ' Kept in a module field so nested ParseExpr calls for parentheses and logical
@@ -181,9 +181,9 @@ Friend Module Term
         End If
         Dim name As Match = Regex.Match(s, "^(?<name>[_a-zA-Z]\w*)", RegexOptions.IgnorePatternWhitespace)
         If name.Success Then
-            Dim sCadena = name.Groups("name").Value
-            If Regex.IsMatch(sCadena, "^(" & sFns & ")$", RegexOptions.IgnoreCase) Then
-                result = ExtractFunctionAndCallEval(s, sCadena, result)
+            Dim sName = name.Groups("name").Value
+            If Regex.IsMatch(sName, "^(" & sFns & ")$", RegexOptions.IgnoreCase) Then
+                result = ExtractFunctionAndCallEval(s, sName, result)
                 s = Regex.Replace(originalTerm, "^\+", "", RegexOptions.IgnorePatternWhitespace)      ' remove initial signs from term
                 AddToUsedVars(s, If(negative, -1, 1) * result)
             Else
@@ -266,9 +266,8 @@ Friend Module Term
             If Not inParentheses.Success Then Exit While
             evaluated = ParseExpr(inParentheses.Groups("in").Value, vars)
             If inParentheses.Value.StartsWith("-") Then evaluated = -evaluated
-            Dim cadena = evaluated.ToString(Us)
             ' Substituting a negative value after "+" would leave "+-", which is folded to "-".
-            s = String.Format("{0}{1}{2}", s.Substring(0, inParentheses.Index), cadena, s.Substring(inParentheses.Index + inParentheses.Length)).Replace("+-", "-")
+            s = String.Format("{0}{1}{2}", s.Substring(0, inParentheses.Index), evaluated.ToString(Us), s.Substring(inParentheses.Index + inParentheses.Length)).Replace("+-", "-")
             AddToUsedVars(origin, s)      ' updating variable values for result table
         End While
         If Regex.IsMatch(s, "[()]") Then      ' checking for syntax errors
