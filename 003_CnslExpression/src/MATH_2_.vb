@@ -91,10 +91,8 @@ Class Factor
         End If
     End Function
     Public Overrides Function ToString() As String
-        Dim s As String
         Dim sE As String = If(exponent Is Nothing, "", "^" + exponent.ToString())
-        s = $"{term}{sE}"
-        Return s
+        Return $"{term}{sE}"
     End Function
 End Class
 
@@ -205,7 +203,7 @@ Public Class MathExpression
         Try
             ' The string is parsed only so that bad input raises here. The parsed result is not
             ' kept, only the text.
-            Dim parsed = parseMathExpression(sMathExpression) 'forza il controllo dei valori della stringa
+            parseMathExpression(sMathExpression) 'forza il controllo dei valori della stringa
             sMath = sMathExpression
         Catch ex As Exception
             ' A bare Throw rethrows with the original stack trace.
@@ -242,12 +240,10 @@ Public Class MathExpression
 
     Public Function Eval() As Double
         ' Only the last, top level entry is evaluated; its "{k}" terms evaluate the groups.
-        Dim d = expressions.Last.Eval()
-        Return d
+        Return expressions.Last.Eval()
     End Function
     Public Overrides Function ToString() As String
-        Dim s = expressions.Last.ToString()
-        Return s
+        Return expressions.Last.ToString()
     End Function
 
 End Class
