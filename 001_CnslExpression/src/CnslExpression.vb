@@ -6,8 +6,7 @@ Imports System.Globalization
 Module Program
     Public Sub Main(ByVal args() As String)
         Dim mathExpresion As MathExpression = MathExpression.parseMathExpression("4ab(-ab+9xy)")
-        Dim strMathExpression As String = mathExpresion.ToString()
-        Console.WriteLine(strMathExpression)
+        Console.WriteLine(mathExpresion.ToString())
         Console.WriteLine(mathExpresion.Eval())
     End Sub
 
@@ -54,28 +53,28 @@ Class AtomicExpression
     Public terms As List(Of Factors)
     Public Shared Function parseExpression(ByVal s As String) As AtomicExpression
         Dim ret As AtomicExpression
-        Dim a() As String = Global11.SplitOutsideBrackets(s, "+"c, False)
-        Dim len1 As Int32 = a.Length()
+        Dim parts() As String = Global11.SplitOutsideBrackets(s, "+"c, False)
+        Dim nParts As Int32 = parts.Length()
         Dim i As Int32
         ' Splits on "-" only when the text has no "+". Each part keeps its minus sign, and before a
         ' name it becomes the factor -1, so "-ab" is -1*ab.
-        If len1 = 1 Then
-            a = Global11.SplitOutsideBrackets(a(0), "-"c, True)
-            len1 = a.Length()
+        If nParts = 1 Then
+            parts = Global11.SplitOutsideBrackets(parts(0), "-"c, True)
+            nParts = parts.Length()
         End If
-        For i = 0 To len1 - 1
-            a(i) = RegularExpressions.Regex.Replace(a(i), "^-(?=[a-zA-Z])", "-1*")
+        For i = 0 To nParts - 1
+            parts(i) = RegularExpressions.Regex.Replace(parts(i), "^-(?=[a-zA-Z])", "-1*")
             If i = 0 Then
                 ret = New AtomicExpression With {
                     .terms = New List(Of Factors) From {
-                        Factors.parseFactors(a(i))
+                        Factors.parseFactors(parts(i))
                     }
                 }
             Else
-                ret.terms.Add(Factors.parseFactors(a(i)))
+                ret.terms.Add(Factors.parseFactors(parts(i)))
             End If
         Next
-        If len1 = 0 Then
+        If nParts = 0 Then
             Return Nothing
         End If
         Return ret
@@ -117,34 +116,34 @@ Partial Class Factors
     Public terms As List(Of Factor)
     Public Shared Function parseFactors(ByVal s As String) As Factors
         Dim ret As Factors
-        Dim a() As String = Global11.SplitOutsideBrackets(s, "*"c, False)
-        Dim len1 As Int32 = a.Length()
+        Dim parts() As String = Global11.SplitOutsideBrackets(s, "*"c, False)
+        Dim nParts As Int32 = parts.Length()
         Dim i As Int32
         ' Falls back to splitting on "(" and then on ")" only when no "*" is present. A "(" stays
         ' with its group, so "2(1+3)" gives the factors 2 and (1+3).
-        If len1 = 1 Then
-            a = Global11.SplitOutsideBrackets(a(0), "("c, True)
-            len1 = a.Length()
+        If nParts = 1 Then
+            parts = Global11.SplitOutsideBrackets(parts(0), "("c, True)
+            nParts = parts.Length()
 
-            If len1 = 1 Then
-                a = Global11.SplitOutsideBrackets(a(0), ")"c, False)
-                len1 = a.Length()
+            If nParts = 1 Then
+                parts = Global11.SplitOutsideBrackets(parts(0), ")"c, False)
+                nParts = parts.Length()
             End If
         End If
 
-        For i = 0 To len1 - 1
+        For i = 0 To nParts - 1
             If i = 0 Then
                 ret = New Factors With {
                     .terms = New List(Of Factor) From {
-                        Factor.parseFactor(a(i))
+                        Factor.parseFactor(parts(i))
                     }
                 }
             Else
-                ret.terms.Add(Factor.parseFactor(a(i)))
+                ret.terms.Add(Factor.parseFactor(parts(i)))
             End If
         Next
 
-        If len1 = 0 Then
+        If nParts = 0 Then
             Return Nothing
         Else
             Return ret
@@ -249,15 +248,15 @@ Class Factor
         Dim trimmedString As String = s.Trim()
 
         Dim ret As Factor = New Factor()
-        Dim a() As String = Global11.SplitOutsideBrackets(trimmedString, "^"c, False)
-        Dim len1 As Int32 = a.Length()
+        Dim parts() As String = Global11.SplitOutsideBrackets(trimmedString, "^"c, False)
+        Dim nParts As Int32 = parts.Length()
         Dim i As Int32
-        For i = 0 To len1 - 1
+        For i = 0 To nParts - 1
             If i = 0 Then
-                ret.term = Term.parseTerm(a(i))
+                ret.term = Term.parseTerm(parts(i))
             Else
                 ' Each later part overwrites the exponent, so "2^3^4" keeps base 2 and exponent 4.
-                ret.exponent = Term.parseTerm(a(i))
+                ret.exponent = Term.parseTerm(parts(i))
             End If
         Next i
 
