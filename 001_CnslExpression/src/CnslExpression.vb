@@ -20,7 +20,7 @@ Public Enum Tipo
     MathExpression
 End Enum
 
-Public Class Global11
+Public Class Globals
     ''' <summary>
     ''' Parsing and printing use en-US number conventions, so "2.5" is read with a dot as the
     ''' decimal separator.
@@ -53,13 +53,13 @@ Class AtomicExpression
     Public terms As List(Of Factors)
     Public Shared Function parseExpression(ByVal s As String) As AtomicExpression
         Dim ret As AtomicExpression
-        Dim parts() As String = Global11.SplitOutsideBrackets(s, "+"c, False)
+        Dim parts() As String = Globals.SplitOutsideBrackets(s, "+"c, False)
         Dim nParts As Int32 = parts.Length()
         Dim i As Int32
         ' Splits on "-" only when the text has no "+". Each part keeps its minus sign, and before a
         ' name it becomes the factor -1, so "-ab" is -1*ab.
         If nParts = 1 Then
-            parts = Global11.SplitOutsideBrackets(parts(0), "-"c, True)
+            parts = Globals.SplitOutsideBrackets(parts(0), "-"c, True)
             nParts = parts.Length()
         End If
         For i = 0 To nParts - 1
@@ -116,17 +116,17 @@ Partial Class Factors
     Public terms As List(Of Factor)
     Public Shared Function parseFactors(ByVal s As String) As Factors
         Dim ret As Factors
-        Dim parts() As String = Global11.SplitOutsideBrackets(s, "*"c, False)
+        Dim parts() As String = Globals.SplitOutsideBrackets(s, "*"c, False)
         Dim nParts As Int32 = parts.Length()
         Dim i As Int32
         ' Falls back to splitting on "(" and then on ")" only when no "*" is present. A "(" stays
         ' with its group, so "2(1+3)" gives the factors 2 and (1+3).
         If nParts = 1 Then
-            parts = Global11.SplitOutsideBrackets(parts(0), "("c, True)
+            parts = Globals.SplitOutsideBrackets(parts(0), "("c, True)
             nParts = parts.Length()
 
             If nParts = 1 Then
-                parts = Global11.SplitOutsideBrackets(parts(0), ")"c, False)
+                parts = Globals.SplitOutsideBrackets(parts(0), ")"c, False)
                 nParts = parts.Length()
             End If
         End If
@@ -202,7 +202,7 @@ Class Term
         ' letter is taken as bracketed, and its first and last characters are stripped. An empty
         ' string throws IndexOutOfRangeException.
         If Char.IsNumber(trimmedString(0)) = True OrElse trimmedString(0) = "-" Then
-            ret.coefficient = Convert.ToDouble(trimmedString, Global11.us)
+            ret.coefficient = Convert.ToDouble(trimmedString, Globals.us)
             ret.tipo = Tipo.coefficient
         ElseIf Char.IsLetter(trimmedString(0)) = True Then
             ret.variable = trimmedString
@@ -221,7 +221,7 @@ Class Term
             Return expression.Eval()
         ElseIf Me.tipo = Tipo.variable Then
             Console.Write("Unknow Variable {0}: ", Me.variable)
-            Return Convert.ToDouble(Console.ReadLine(), Global11.us)
+            Return Convert.ToDouble(Console.ReadLine(), Globals.us)
         Else
             Return coefficient
         End If
@@ -234,7 +234,7 @@ Class Term
         ElseIf Me.tipo = Tipo.variable Then
             Return variable
         Else
-            Return coefficient.ToString(Global11.us)
+            Return coefficient.ToString(Globals.us)
         End If
     End Function
     Public coefficient As Double
@@ -248,7 +248,7 @@ Class Factor
         Dim trimmedString As String = s.Trim()
 
         Dim ret As Factor = New Factor()
-        Dim parts() As String = Global11.SplitOutsideBrackets(trimmedString, "^"c, False)
+        Dim parts() As String = Globals.SplitOutsideBrackets(trimmedString, "^"c, False)
         Dim nParts As Int32 = parts.Length()
         Dim i As Int32
         For i = 0 To nParts - 1

@@ -25,7 +25,7 @@ Class Term
         Dim group = Regex.Match(s, "^\+?\{(\d+)\}$")
         ' Invariant culture, so '2.5' reads as a number on every locale; a leading sign such as
         ' '-5' also parses here.
-        If Double.TryParse(s, Global11.us, t.coefficient) Then
+        If Double.TryParse(s, Globals.us, t.coefficient) Then
             t.tipo = Tipo.coefficient
         ElseIf group.Success Then
             t.expression = MathExpression.ofGroup(groups(CInt(group.Groups(1).Value)))
@@ -53,7 +53,7 @@ Class Term
 
         Select Case tipo
             Case Tipo.coefficient
-                s = coefficient.ToString(Global11.us)
+                s = coefficient.ToString(Globals.us)
             Case Tipo.variable
                 s = variable
             Case Tipo.MathExpression

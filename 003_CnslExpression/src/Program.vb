@@ -5,6 +5,6 @@ Module Program
         Console.WriteLine(se)
         Console.WriteLine(m.ToString())
         ' This prints with the invariant culture, so the decimal point is always '.'.
-        Console.WriteLine(m.Eval().ToString(Global11.us))
+        Console.WriteLine(m.Eval().ToString(Globals.us))
     End Sub
 End Module

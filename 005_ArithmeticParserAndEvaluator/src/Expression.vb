@@ -43,7 +43,7 @@ Public Module Expression
 				   Not Regex.IsMatch(str, "[-+*/^]$", RegexOptions.IgnorePatternWhitespace) AndAlso
 				   Regex.Matches(str, "\(").Count = Regex.Matches(str, "\)").Count Then
 					Dim num As Double
-					If Double.TryParse(str, Global11.us, num) Then
+					If Double.TryParse(str, Globals.us, num) Then
 						result += num
 					Else
 						result += ProductAndDivision.ParseProductAndDivision(str)

@@ -12,7 +12,7 @@ Friend Module Term
 
 		'test if the string is a number
 		match = Regex.Match(s, "^(\s*(?<num>[^\s!]+))")
-		If match.Success AndAlso Double.TryParse(match.Groups("num").Value.Trim(), Global11.us, result) Then
+		If match.Success AndAlso Double.TryParse(match.Groups("num").Value.Trim(), Globals.us, result) Then
 			s = s.Replace(match.Groups("num").Value, "")
 		End If
 

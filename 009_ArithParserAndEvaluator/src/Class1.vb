@@ -305,7 +305,7 @@ Friend Module Term
 
 End Module
 
-Public Module Global11
+Public Module Globals
     ''' <summary>
     ''' A fixed en-US culture keeps "." as the decimal separator whatever the machine culture is.
     ''' </summary>

@@ -1,6 +1,6 @@
 Imports System.Globalization
 
-Public Module Global11
+Public Module Globals
 	''' <summary>
 	''' Invariant culture makes "." the decimal separator on any machine, so "1.5" reads as 1.5.
 	''' </summary>

@@ -1,5 +1,5 @@
 Imports System.Globalization
-Public Class Global11
+Public Class Globals
     ''' <summary>
     ''' Shared invariant culture, so numbers use '.' on every machine locale.
     ''' </summary>
