@@ -11,7 +11,6 @@ Module GCD_LCM
     End Function
 
     Public Function GCD(ByVal a As Double, ByVal b As Double) As Integer
-        Dim lValue As Integer = 0
         Dim r As Double
 
         If a < 0 Then a = -a
@@ -25,9 +24,7 @@ Module GCD_LCM
             b = r
         End While
 
-        lValue = CInt(a)
-
-        Return lValue
+        Return CInt(a)
     End Function
 
     Public Function LCM_Multiple(ByVal numbers() As Double) As Integer
@@ -43,8 +40,7 @@ Module GCD_LCM
         Dim gcdValue As Integer = GCD(a, b)
         ' Dividing before multiplying keeps the intermediate value small, e.g. LCM(4,6) = (4\2)*6
         ' = 12. A zero input returned 0 above, so the divisor is never 0.
-        Dim lcmValue As Integer = CInt((a \ gcdValue) * b)
-        Return lcmValue
+        Return CInt((a \ gcdValue) * b)
     End Function
 
 End Module

@@ -117,18 +117,18 @@ Module Term
         If i <> 0 Then
             Dim sName As String = s.Substring(0, i).Trim()
             Dim sExtra As String = s.Substring(i).Trim()
-            Dim vary As Double
+            Dim nameValue As Double
 
             AddToUsedVars(sName, s.Trim())
 
             ' Built-in names are checked first. Only a zero result falls through to the variable
             ' table, so a variable named like a built-in such as "pi" is never read.
-            vary = EvalFns.EvalFn(sName, Nothing, vary)
-            If vary <> 0 Then
-                value = vary
+            nameValue = EvalFns.EvalFn(sName, Nothing, nameValue)
+            If nameValue <> 0 Then
+                value = nameValue
             ElseIf vars IsNot Nothing AndAlso vars.ContainsKey(sName) Then
-                vary = vars.Item(sName)
-                value = vary
+                nameValue = vars.Item(sName)
+                value = nameValue
             Else ' Variable not defined
                 Throw New Exception("Variable [" & sName & "] not defined.")
             End If
@@ -136,7 +136,7 @@ Module Term
             If sExtra.Length > 0 Then
                 ' Trailing text is evaluated again with the value prepended, e.g. x = 3 with "x+1"
                 ' becomes Eval("3+1").
-                Return Eval(vary & sExtra)
+                Return Eval(nameValue & sExtra)
             Else
                 Return value
             End If
@@ -159,24 +159,24 @@ Module Term
         If s.Chars(0) = "("c AndAlso s.Chars(s.Length - 1) = ")"c Then
             '----------------- count balanced expressions
             Dim pc As Int32 = 0
-            Dim Escaped As Boolean = False
-            Dim InnerSign As Boolean = False
+            Dim InDoubleQuotes As Boolean = False
+            Dim InSingleQuotes As Boolean = False
             Dim index As Integer
             For index = 0 To s.Length - 1
-                If s.Chars(index) = "("c AndAlso index <> s.Length - 1 AndAlso Not Escaped AndAlso Not InnerSign Then
+                If s.Chars(index) = "("c AndAlso index <> s.Length - 1 AndAlso Not InDoubleQuotes AndAlso Not InSingleQuotes Then
                     pc = pc + 1
                 End If
 
-                If s.Chars(index) = ")"c AndAlso Not Escaped AndAlso Not InnerSign Then
+                If s.Chars(index) = ")"c AndAlso Not InDoubleQuotes AndAlso Not InSingleQuotes Then
                     pc = pc - 1
                 End If
 
                 If s.Chars(index) = """"c Then
-                    Escaped = Not Escaped
+                    InDoubleQuotes = Not InDoubleQuotes
                 End If
 
                 If s.Chars(index) = "'"c Then
-                    InnerSign = Not InnerSign
+                    InSingleQuotes = Not InSingleQuotes
                 End If
 
             Next
